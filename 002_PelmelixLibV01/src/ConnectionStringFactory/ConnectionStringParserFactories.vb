@@ -1,0 +1,34 @@
+Namespace ConnectionStringFactory
+    Public NotInheritable Class ConnectionStringParserFactories
+        ''' <summary>
+        ''' Uses the same name list as ConnectionControlsFactories, because each panel factory
+        ''' builds its parser from its own provider name. Spaces around the name are ignored. An
+        ''' unknown name leaves LResult as Nothing and returns it.
+        ''' </summary>
+        Public Shared Function GetFactory(ByVal AProviderName As String) As ConnectionStringParserFactory
+            Dim LResult As ConnectionStringParserFactory = Nothing
+
+            Select Case AProviderName.Trim()
+
+                Case "MySql.Data.MySqlClient" : Return New MySQLConnectionStringParser(AProviderName)
+
+                Case "System.Data.OleDb" : Return New AccessConnectionStringParser(AProviderName)
+
+                Case "System.Data.SqlClient" : Return New SQLServerConnectionStringParser(AProviderName)
+
+                Case "System.Data.SqlServerCe.3.5" : Return New SQLServerCEConnectionStringParser(AProviderName)
+
+                Case "System.Data.OracleClient" : Return New OracleConnectionStringParser(AProviderName)
+
+                Case "Oracle.DataAccess.Client" : Return New OracleConnectionStringParser(AProviderName)
+
+                Case "Oracle.ManagedDataAccess.Client" : Return New OracleConnectionStringParser(AProviderName)
+
+                Case "FirebirdSql.Data.FirebirdClient" : Return New FirebirdClientConnectionStringParser(AProviderName)
+
+            End Select
+
+            Return LResult
+        End Function
+    End Class
+End Namespace

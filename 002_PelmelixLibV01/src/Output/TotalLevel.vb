@@ -1,0 +1,15 @@
+Namespace Output
+Public Interface ITotalLevel
+    Sub Accumulate(ByVal AArgs As TotalLevelAccumulateArgs)
+    Sub PrintTotais()
+    Sub ZeraTotais()
+End Interface
+
+''' <summary>
+''' Passes the break level number and the current row to Accumulate.
+''' </summary>
+Public Class TotalLevelAccumulateArgs
+    Public Level As Int32
+    Public Row As DataRow
+End Class
+End Namespace
