@@ -61,7 +61,7 @@ Public Class AppUserData
   End Function
   Public Sub LoadAppData()
     ' Only rows whose NidUsuario equals the constructor argument are loaded.
-    Dao.Fill("tappuserdata", "*", "NidUsuario", FNidUsuario)
+    Dao.Fill("tappuserdata", "*", "NidUsuario", New Object() {FNidUsuario})
   End Sub
   Public Sub SaveAppData()
     Dao.Update()

@@ -67,7 +67,7 @@ Public Class UserData
   End Function
   Public Sub LoadUserData()
     ' Only rows whose DesUserName equals the current Windows login name are loaded.
-    Dao.Fill("tuserdata", "*", "DesUserName", Environment.UserName)
+    Dao.Fill("tuserdata", "*", "DesUserName", New Object() {Environment.UserName})
   End Sub
   Public Sub SaveUserData()
     Dao.Update()

@@ -15,7 +15,7 @@ Namespace ConnectionStringFactory
                 DirectCast(Me.Control, Controls.AccessConnectionEntity).Datasource = CStr(.Item("Data source"))
                 DirectCast(Me.Control, Controls.AccessConnectionEntity).User = CStr(.Item("User ID"))
                 ' The panel gets Crypt.Decrypt of the stored value, while the parser's Password
-                ' setter stores Crypt.ao of the panel value. These two calls must stay paired.
+                ' setter stores Crypt.Encrypt of the panel value. These two calls must stay paired.
                 DirectCast(Me.Control, Controls.AccessConnectionEntity).Password = Security.Crypt.Decrypt(CStr(.Item("Password")))
             End With
         End Sub

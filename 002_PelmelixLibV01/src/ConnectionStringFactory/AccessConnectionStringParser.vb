@@ -35,7 +35,7 @@ Namespace ConnectionStringFactory
         End Property
 
         ''' <summary>
-        ''' The getter returns the stored form, not what was assigned. The setter keeps Crypt.ao of
+        ''' The getter returns the stored form, not what was assigned. The setter keeps Crypt.Encrypt of
         ''' the value, and the panel reads it back through Crypt.Decrypt.
         ''' </summary>
         Public Overrides Property Password() As String
@@ -43,7 +43,7 @@ Namespace ConnectionStringFactory
                 Return CStr(Me.DBConnectionStringBuilder("Password"))
             End Get
             Set(ByVal value As String)
-                Me.DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                Me.DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
             End Set
         End Property
     End Class

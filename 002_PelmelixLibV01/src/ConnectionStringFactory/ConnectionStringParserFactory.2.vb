@@ -1,7 +1,7 @@
 Namespace ConnectionStringFactory
     ''' <summary>
     ''' Maps MySQL connection string keys to properties. The Password setter passes the value
-    ''' through Security.Crypt.ao, while the getter returns the stored text unchanged.
+    ''' through Security.Crypt.Encrypt, while the getter returns the stored text unchanged.
     ''' </summary>
     Public Class MySQLConnectionStringParser
         Inherits ConnectionStringParserFactory
@@ -18,7 +18,7 @@ Namespace ConnectionStringFactory
 
             Set(ByVal value As String)
 
-                DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
 
             End Set
 
@@ -227,7 +227,7 @@ Namespace ConnectionStringFactory
                 .Server = Me.OracleControl.Server
                 .User = Me.OracleControl.User
                 ' The panel text is passed as is, because the parser's Password setter applies
-                ' Security.Crypt.ao.
+                ' Security.Crypt.Encrypt.
                 .Password = Me.OracleControl.Password
                 ' Oracle is the only provider here that sets Persist Security Info, and it is
                 ' always True.
@@ -287,14 +287,14 @@ Namespace ConnectionStringFactory
             Get
 
                 ' Unlike the other parsers, this getter also passes the stored value through
-                ' Security.Crypt.ao.
-                Return Security.Crypt.ao(DBConnectionStringBuilder("Password"))
+                ' Security.Crypt.Encrypt.
+                Return Security.Crypt.Encrypt(DBConnectionStringBuilder("Password"))
 
             End Get
 
             Set(ByVal value As String)
 
-                DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
 
             End Set
 
@@ -364,7 +364,7 @@ Namespace ConnectionStringFactory
 
             Set(ByVal value As String)
 
-                DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
 
             End Set
 
@@ -449,7 +449,7 @@ Namespace ConnectionStringFactory
 
     ''' <summary>
     ''' The Password getter returns the stored text unchanged, while the setter applies
-    ''' Security.Crypt.ao.
+    ''' Security.Crypt.Encrypt.
     ''' </summary>
     Public Class SQLServerConnectionStringParser
         Inherits ConnectionStringParserFactory
@@ -464,7 +464,7 @@ Namespace ConnectionStringFactory
 
             Set(ByVal value As String)
 
-                DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
 
             End Set
 

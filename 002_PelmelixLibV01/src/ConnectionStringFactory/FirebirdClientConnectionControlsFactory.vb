@@ -14,7 +14,7 @@ Namespace ConnectionStringFactory
                 DirectCast(Me.Control, Controls.FirebirdClientConnectionEntity).DataSource = CStr(.Item("data source"))
                 DirectCast(Me.Control, Controls.FirebirdClientConnectionEntity).InitialCatalog = CStr(.Item("initial catalog"))
                 DirectCast(Me.Control, Controls.FirebirdClientConnectionEntity).UserId = CStr(.Item("user id"))
-                ' This pairs with Crypt.ao in the parser's Password setter, so the panel always
+                ' This pairs with Crypt.Encrypt in the parser's Password setter, so the panel always
                 ' holds the value after Crypt.Decrypt.
                 DirectCast(Me.Control, Controls.FirebirdClientConnectionEntity).Password = Security.Crypt.Decrypt(CStr(.Item("password")))
             End With

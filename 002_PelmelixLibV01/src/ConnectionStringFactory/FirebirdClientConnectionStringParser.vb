@@ -38,14 +38,14 @@ Namespace ConnectionStringFactory
         End Property
 
         ''' <summary>
-        ''' The getter returns the stored form, while the setter keeps Crypt.ao of the value.
+        ''' The getter returns the stored form, while the setter keeps Crypt.Encrypt of the value.
         ''' </summary>
         Public Overrides Property Password() As String
             Get
                 Return CStr(Me.DBConnectionStringBuilder("password"))
             End Get
             Set(ByVal value As String)
-                Me.DBConnectionStringBuilder("password") = Security.Crypt.ao(value)
+                Me.DBConnectionStringBuilder("password") = Security.Crypt.Encrypt(value)
             End Set
         End Property
     End Class

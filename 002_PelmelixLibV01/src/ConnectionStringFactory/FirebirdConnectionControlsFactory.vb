@@ -14,7 +14,7 @@ Namespace ConnectionStringFactory
                 DirectCast(Me.Control, Controls.FirebirdConnectionEntity).ServerType = CInt(.Item("ServerType"))
                 DirectCast(Me.Control, Controls.FirebirdConnectionEntity).Database = CStr(.Item("Database"))
                 DirectCast(Me.Control, Controls.FirebirdConnectionEntity).User = CStr(.Item("User"))
-                ' The password is read through Crypt.Decrypt to match the Crypt.ao in the parser's
+                ' The password is read through Crypt.Decrypt to match the Crypt.Encrypt in the parser's
                 ' Password setter.
                 DirectCast(Me.Control, Controls.FirebirdConnectionEntity).Password = Security.Crypt.Decrypt(CStr(.Item("Password")))
             End With

@@ -28,14 +28,14 @@ Namespace ConnectionStringFactory
         End Property
 
         ''' <summary>
-        ''' The getter returns the stored form, while the setter keeps Crypt.ao of the value.
+        ''' The getter returns the stored form, while the setter keeps Crypt.Encrypt of the value.
         ''' </summary>
         Public Overrides Property Password() As String
             Get
                 Return CStr(Me.DBConnectionStringBuilder("Password"))
             End Get
             Set(ByVal value As String)
-                Me.DBConnectionStringBuilder("Password") = Security.Crypt.ao(value)
+                Me.DBConnectionStringBuilder("Password") = Security.Crypt.Encrypt(value)
             End Set
         End Property
 

@@ -13,7 +13,7 @@ Namespace ConnectionStringFactory
                 DirectCast(Me.Control, Controls.MySQLConnectionEntity).Database = CStr(.Item("Database"))
                 DirectCast(Me.Control, Controls.MySQLConnectionEntity).User = CStr(.Item("User"))
                 DirectCast(Me.Control, Controls.MySQLConnectionEntity).Port = CStr(.Item("Port"))
-                ' The panel gets Crypt.Decrypt of the stored value, the counterpart of Crypt.ao in
+                ' The panel gets Crypt.Decrypt of the stored value, the counterpart of Crypt.Encrypt in
                 ' the parser's Password setter.
                 DirectCast(Me.Control, Controls.MySQLConnectionEntity).Password = Security.Crypt.Decrypt(CStr(.Item("Password")))
                 Try

@@ -222,7 +222,7 @@ Public Class ComboBoxSuggestAppend
         Dim LDataRow As DataRowView = ComboBox.Items(0)
         iDao.OpenEmptyTable(Table)
         iDao.Append()
-        CopyData(LDataRow.Row, iDao.CurrentRow)
+        DB.DBUtils.CopyData(LDataRow.Row, iDao.CurrentRow)
         iDao.Field(FieldNid) = DB.DBSequence.GetSequence(Table)
         iDao.Field(FieldDisplay) = ComboBox.Text
         ' The code is the new Nid padded to six digits, so sequence 42 gives "000042", the same

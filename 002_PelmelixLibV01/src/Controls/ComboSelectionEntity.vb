@@ -37,7 +37,7 @@ Public Class ComboSelectionEntity
     Public Overridable Sub GetDataRow(ATable As String, AKeyField As String)
         Dim lDao As New DBDao(String.Empty)
 
-        lDao.Fill(ATable, "*", AKeyField, ComboEdit.TextBox.Text)
+        lDao.Fill(ATable, "*", AKeyField, New Object() {ComboEdit.TextBox.Text})
         ' When nothing matches, ChosenRow keeps its current value.
         If Not lDao.IsEmpty Then
             ChosenRow = lDao.CurrentRow

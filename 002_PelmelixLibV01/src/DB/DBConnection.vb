@@ -82,7 +82,7 @@ Public Class DBConnection
         Dim Provider As String = ""
 
         ' Connection string builder for handling MS-Access and other DB's Connstring.
-        Dim CB As DbConnectionStringBuilder = Nothing
+        Dim CB As System.Data.Common.DbConnectionStringBuilder = Nothing
 
         If String.IsNullOrEmpty(AProviderName) Then
             AProviderName = DBFactory.Provider(AConnectionName)
@@ -91,7 +91,7 @@ Public Class DBConnection
         ' An empty input is cached and returned as "" under this name.
         If AConnectionString <> String.Empty Then
 
-            Dim RB As New Text.StringBuilder
+            Dim RB As New System.Text.StringBuilder
 
             ' Vamos adicionando as outras propriedades, tipo... todos os "Se Não" do Conn.String !
             For Each BM As String In AConnectionString.Split(";")

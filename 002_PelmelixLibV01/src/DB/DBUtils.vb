@@ -1,5 +1,4 @@
 Imports System.Data.DataRow
-Imports System.Data.IDbDataParameter
 Imports System.Data
 
 Namespace DB

@@ -8,7 +8,11 @@ Namespace Output
 
         Sub Initialize()
 
-        Sub Accumulate(Args As TotalLevelAccumulateArgs)
+        Sub Accumulate(ByVal AArgs As TotalLevelAccumulateArgs)
+
+        Sub PrintTotais()
+
+        Sub ZeraTotais()
 
     End Interface
 

@@ -1,10 +1,4 @@
 Namespace Output
-Public Interface ITotalLevel
-    Sub Accumulate(ByVal AArgs As TotalLevelAccumulateArgs)
-    Sub PrintTotais()
-    Sub ZeraTotais()
-End Interface
-
 ''' <summary>
 ''' Passes the break level number and the current row to Accumulate.
 ''' </summary>

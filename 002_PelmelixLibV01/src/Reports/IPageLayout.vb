@@ -6,5 +6,7 @@ Namespace Reports
         ''' </summary>
         Sub Print(APrintPage As PrintPage)
 
+        Property PrintItems As List(Of IPrintBlock)
+
     End Interface
 End Namespace

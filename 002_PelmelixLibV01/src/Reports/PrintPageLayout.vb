@@ -5,7 +5,7 @@ Namespace Reports
 Public Class PrintPageLayout
 	Implements IPageLayout
 
-	Public Property PrintItems As New List (Of IPrintBlock)
+	Public Property PrintItems As New List (Of IPrintBlock) Implements IPageLayout.PrintItems
 
 	Public Sub New()
 		MyBase.New()
