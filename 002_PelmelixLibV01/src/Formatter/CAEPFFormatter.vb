@@ -27,9 +27,9 @@ Namespace Formatter
             ' mask as 14 digits.
             Dim vFormatableValue As String = New String(vInternalValue.Where(Function(c) Char.IsDigit(c)).ToArray())
             ' The constructor passes an empty mask, so mask and length are set on every call:
-            ' 3+3+3+3+2 = 14 places.
+            ' 3+3+3+3+2 = 14 places plus 4 separators, 18 characters wide.
             Me.FMask = "###'.'###'.'###'/'###'-'##"
-            Me.FLength = 14
+            Me.FLength = 18
             Return MyBase.Format(vFormatableValue)
         End Function
 
