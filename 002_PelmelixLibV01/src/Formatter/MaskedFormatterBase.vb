@@ -24,9 +24,9 @@ Public Class MaskedFormatterBase : Inherits FormatterBase
             Return String.Empty
         End If
 
-        ' Padding restores leading zeros the numeric parse dropped. CPF 01234567890 masks to
-        ' 12.345.678-90 and pads to 012.345.678-90.
-        Return numero.ToString(FMask).PadLeft(CInt(FLength), "0"c)
+        ' Each # becomes a 0 placeholder, so the leading zeros the numeric parse dropped come back in
+        ' their groups: CPF 00000000191 gives 000.000.001-91.
+        Return numero.ToString(FMask.Replace("#"c, "0"c)).PadLeft(CInt(FLength), "0"c)
     End Function
 
 End Class

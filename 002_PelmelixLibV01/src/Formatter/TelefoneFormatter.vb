@@ -8,9 +8,8 @@ Public Class TelefoneFormatter : Inherits MaskedFormatterBase
     Public Overrides Function Format(ByVal AObject As Object) As String
         Dim tmp As String = MyBase.Format(AObject)
 
-        ' A padded zero lands outside the parenthesis and is moved inside. For example,
-        ' "01234567890" masks to "(12)3456-7890", pads to "0(12)3456-7890", and becomes
-        ' "(012)3456-7890".
+        ' A zero padded outside the parenthesis is moved inside it. The base already prints
+        ' "01234567890" and "1234567890" as "(012)3456-7890".
         If tmp.StartsWith("0(") Then
             tmp = "(0" & tmp.Substring(2)
         End If
