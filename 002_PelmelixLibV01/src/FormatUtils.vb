@@ -88,11 +88,10 @@ Public Class FormatUtils
         Return FormatAge(DateTime.Today, ADateStart)
     End Function
     Public Shared Function FormatAge(ByVal ADateRef As DateTime, ByVal ADateStart As DateTime) As String
-        Dim Diferenca As TimeSpan = (ADateRef - ADateStart)
-        Dim Anos As Integer = CInt(Diferenca.TotalDays)
+        Dim Anos As Integer = ADateRef.Year - ADateStart.Year
+        If ADateStart.Date.AddYears(Anos) > ADateRef.Date Then Anos -= 1
 
-
-        Return String.Empty
+        Return Anos.ToString()
     End Function
 
 End Class
