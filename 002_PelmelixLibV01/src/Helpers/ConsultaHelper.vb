@@ -26,7 +26,7 @@ Public Class ConsultaHelper
             Case AgrupamentoEnum.SEMESTRAL
                 ' An end month of 1 to 6 means the first semester.
                 If ADatFim.Month < 7 Then
-                    Return String.Concat("1º Sem", ADatInicio.ToString(DESFORAno))
+                    Return String.Concat("1º Sem ", ADatInicio.ToString(DESFORAno))
                 Else
                     Return String.Concat("2º Sem ", ADatInicio.ToString(DESFORAno))
                 End If
