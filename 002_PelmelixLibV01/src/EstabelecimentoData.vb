@@ -12,7 +12,8 @@ Public Class EstabelecimentoData
         FDao = New DB.DBLiveDao("")
         FDao.OpenEmptyTable("testabelecimentodata")
         FDao.CreateDBCommands("testabelecimentodata")
-        ' The rows load only once, on first access to Dao.
+        ' The rows load only once, on first access to Dao, and only for the establishment given
+        ' to the constructor.
         LoadAppData()
       End If
       Return FDao
@@ -59,8 +60,8 @@ Public Class EstabelecimentoData
     End If
   End Function
   Public Sub LoadAppData()
-    ' Every row of testabelecimentodata is loaded, with no filter on NIDESTABELECIMENTO.
-    Dao.Fill("testabelecimentodata", "*")
+    ' Only rows whose NidEstabelecimento equals the constructor argument are loaded.
+    Dao.Fill("testabelecimentodata", "*", "NidEstabelecimento", New Object() {FNidEstabelecimento})
   End Sub
   Public Sub SaveAppData()
     Dao.Update()

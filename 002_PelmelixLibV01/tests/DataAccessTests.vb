@@ -55,8 +55,7 @@ Public Class DataAccessTests
         Try
             LStored.AddStoredConnection("dat_alt", TestDatabase.StoredConnectionString() & ";Character Set=latin1", TestDatabase.ProviderName)
             LStored.SetConnectionDefault("dat_alt")
-            Dim LSalva = ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = TestDatabase.ConfigPath}, ConfigurationUserLevel.None)
-            Assert.Equal("dat_alt", LSalva.AppSettings.Settings("ConnectionDefault").Value)
+            Assert.Equal("dat_alt", ConexaoPadraoSalva())
             LDao.Fill("SELECT @@character_set_client AS Cs")
             Assert.Equal("latin1", LDao.FieldAsString("Cs"))
         Finally
@@ -65,7 +64,16 @@ Public Class DataAccessTests
         End Try
         LDao.Fill("SELECT @@character_set_client AS Cs")
         Assert.NotEqual("latin1", LDao.FieldAsString("Cs"))
+        Assert.Equal(TestDatabase.ConnectionName, ConexaoPadraoSalva())
     End Sub
+
+    ''' <summary>The default connection saved in the product config, checked with its stored string.</summary>
+    Private Shared Function ConexaoPadraoSalva() As String
+        Dim LSalva = ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = TestDatabase.ConfigPath}, ConfigurationUserLevel.None)
+        Dim LNome = LSalva.AppSettings.Settings("ConnectionDefault").Value
+        Assert.Equal(DBStoredConnections.Instance().ConnectionSettingsCollection(LNome).ConnectionString, LSalva.ConnectionStrings.ConnectionStrings(LNome).ConnectionString)
+        Return LNome
+    End Function
 
     ''' <summary>A host starting with a blank stored entry: it is dropped and ConnectionDefault still read.</summary>
     <Fact>
@@ -128,7 +136,7 @@ Public Class DataAccessTests
             Assert.Equal({"OracleParameter :Nome", "OracleParameter :Nome"}, {LParam.GetType().Name & " " & LParam.ParameterName, LParam5.GetType().Name & " " & LParam5.ParameterName})
             Dim LQuery As New DBQueryBuilder("dat_ora", "tpessoa AS p")
             Dim LFiltro = LQuery.AddFilter("p.NomPessoa", "Ana")
-            Assert.Equal("SELECT * FROM tpessoa p WHERE (p.NomPessoa = :" & LFiltro.ID & ")", LQuery.GetText())
+            Assert.Equal("SELECT * FROM tpessoa p  WHERE (p.NomPessoa  =  :" & LFiltro.ID & ")", LQuery.GetText())
             Assert.Equal(":" & LFiltro.ID, LQuery.GetParameters()(0).ParameterName)
         Finally
             LConns.Remove("dat_ora")
@@ -233,13 +241,18 @@ Public Class DataAccessTests
         Dim LEs2 As New EstabelecimentoData(LDono + 1) : Grava(LEs2, LChave, "e2") : LEs2.SaveAppData()
         TestDatabase.Execute("INSERT INTO tuserdata (NidUserData, DesUserName, NomKey, DESVALUE) VALUES (@p0, 'dat_outro', @p1, 'texto outro')", DBSequence.GetSequence("tuserdata"), LChave & "s")
         Dim LOs As New UserData() : Grava(LOs, LChave, "os") : LOs.SaveUserData()
-
-        Confere(New AppData(), LChave, "app")
-        Confere(New AppUserData(LDono), LChave, "u1")
-        Confere(New AppUserData(LDono + 1), LChave, "u2")
-        Confere(New EstabelecimentoData(LDono), LChave, "e1")
-        Confere(New EstabelecimentoData(LDono + 1), LChave, "e2")
-        Confere(New UserData(), LChave, "os")
+        Try
+            Confere(New AppData(), LChave, "app")
+            Confere(New AppUserData(LDono), LChave, "u1")
+            Confere(New AppUserData(LDono + 1), LChave, "u2")
+            Confere(New EstabelecimentoData(LDono), LChave, "e1")
+            Confere(New EstabelecimentoData(LDono + 1), LChave, "e2")
+            Confere(New UserData(), LChave, "os")
+        Finally
+            For Each LTabela In {"tappdata", "tappuserdata", "testabelecimentodata", "tuserdata"}
+                TestDatabase.Execute("DELETE FROM " & LTabela & " WHERE NomKey LIKE @p0", LChave & "%")
+            Next
+        End Try
     End Sub
 
     <Fact>

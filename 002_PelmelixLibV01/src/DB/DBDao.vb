@@ -270,6 +270,7 @@ Namespace DB
         End Sub
 
         Public Sub New(ByVal ATransaction As IDbTransaction, Optional ByVal AConnectionName As String = "")
+            FConnectionName = AConnectionName
             FTransaction = ATransaction
             FConnection = ATransaction.Connection
             FSelectCommand = DBCommand.newCommand("", FConnection, FConnectionName)

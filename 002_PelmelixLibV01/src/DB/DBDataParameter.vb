@@ -55,9 +55,9 @@ Namespace DB
 
 
         Public Overloads Shared Function newDataParameter(ByVal AParameterName As String, ByVal AValue As Object, Optional ByVal AConnectionName As String = "") As IDbDataParameter
-            Dim param As IDbDataParameter = DBFactory.Instance("").CreateParameter
-            ' The prefix comes from the active connection; on SQL Server "Id" becomes "@Id".
-            param.ParameterName = paramChar("") & AParameterName
+            Dim param As IDbDataParameter = DBFactory.Instance(AConnectionName).CreateParameter
+            ' The prefix comes from the named connection, or the active one; on SQL Server "Id" becomes "@Id".
+            param.ParameterName = paramChar(AConnectionName) & AParameterName
             param.Value = AValue
 
             Return param
@@ -65,7 +65,7 @@ Namespace DB
 
         Public Overloads Shared Function newDataParameter(ByVal AParameterName As String, ByVal AValue As Object, ByVal ASize As Integer, ByVal ADbType As DbType, Optional ByVal AConnectionName As String = "") As IDbDataParameter
             Dim param As IDbDataParameter = DBFactory.Instance(AConnectionName).CreateParameter
-            param.ParameterName = paramChar("") & AParameterName
+            param.ParameterName = paramChar(AConnectionName) & AParameterName
             param.Value = AValue
             param.Size = ASize
             param.DbType = ADbType

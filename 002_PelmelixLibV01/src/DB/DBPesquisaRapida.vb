@@ -64,9 +64,9 @@ Namespace DB
             End If
 
             Dim parametro As IDbDataParameter
-            ' The type, and for OleDb a size of 100, are set on the first parameter of the
-            ' collection.
-            parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(0)
+            ' The type, and for OleDb a size of 100, are set on the parameter just added, the last
+            ' of the collection.
+            parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(FDBCadastro.DataAdapter.SelectCommand.Parameters.Count - 1)
             parametro.DbType = Util.GetDbType(AType)
             If DBStoredConnections.Instance.ActiveConnection.ProviderName = "System.Data.OleDb" Then
                 parametro.Size = 100
@@ -130,7 +130,7 @@ Namespace DB
 
             If DBStoredConnections.Instance.ActiveConnection.ProviderName = "System.Data.OleDb" Then
                 Dim parametro As OleDbParameter
-                parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(0)
+                parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(FDBCadastro.DataAdapter.SelectCommand.Parameters.Count - 1)
                 parametro.Size = 100
                 parametro.DbType = DbType.String
             End If
@@ -192,7 +192,7 @@ Namespace DB
 
             If DBStoredConnections.Instance.ActiveConnection.ProviderName = "System.Data.OleDb" Then
                 Dim parametro As OleDbParameter
-                parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(0)
+                parametro = FDBCadastro.DataAdapter.SelectCommand.Parameters(FDBCadastro.DataAdapter.SelectCommand.Parameters.Count - 1)
                 parametro.Size = 100
                 parametro.DbType = DbType.String
             End If

@@ -153,16 +153,15 @@ Namespace DB
 
 		Private Sub Initialize(Optional ByVal AConnectionName As String = "")
 			FDbProviderFactory = DBFactory.Instance(AConnectionName)
-			' Provider() without an argument reads the active connection, so both flags follow the
-			' active connection rather than AConnectionName.
-			FNestedJoins = DBFactory.Provider().Equals("System.Data.OleDb") OrElse (DBFactory.Provider().Equals("Microsoft.Jet.OLEDB.4.0"))
-			FSkipAliasKeyword = (DBFactory.Provider().Equals("System.Data.OracleClient") OrElse DBFactory.Provider().Equals("Oracle.ManagedDataAccess.Client")) OrElse DBFactory.Provider().Equals("Oracle.DataAccess.Client")
+			' Both flags follow the provider of AConnectionName (the active connection when empty).
+			FNestedJoins = DBFactory.Provider(AConnectionName).Equals("System.Data.OleDb") OrElse (DBFactory.Provider(AConnectionName).Equals("Microsoft.Jet.OLEDB.4.0"))
+			FSkipAliasKeyword = (DBFactory.Provider(AConnectionName).Equals("System.Data.OracleClient") OrElse DBFactory.Provider(AConnectionName).Equals("Oracle.ManagedDataAccess.Client")) OrElse DBFactory.Provider(AConnectionName).Equals("Oracle.DataAccess.Client")
 			' Removes the AS keyword for Oracle, so "Orders AS o" becomes "Orders o". Only these
 			' four casings are replaced.
 			If FSkipAliasKeyword AndAlso TableName IsNot Nothing Then
 				TableName = TableName.Replace(" AS ", " ").Replace(" As ", " ").Replace(" as ", " ").Replace(" aS ", " ")
 			End If
-			FParamChar = DBDataParameter.paramChar("")
+			FParamChar = DBDataParameter.paramChar(AConnectionName)
 		End Sub
 
 		Public Function BuildFieldText() As String

@@ -21,9 +21,9 @@ Public Class DBStoredConnections
         ' with no active connection.
         Try
             ' Removendo as configurações incorretas.
-            For Each css As ConnectionStringSettings In ConnectionSettingsCollection
+            For Each css As ConnectionStringSettings In ConnectionSettingsCollection.Cast(Of ConnectionStringSettings).ToList()
                 ' An entry with a blank provider or connection string is removed, and the
-                ' configuration file is saved at once.
+                ' configuration file is saved at once; the loop runs over a copy of the collection.
                 If (css.ProviderName.Trim() = "") OrElse (css.ConnectionString.Trim() = "") Then
                     Me.RemoveStoredConnection(css.Name)
                 End If
@@ -114,7 +114,9 @@ Public Class DBStoredConnections
         Else
             Me.Configuration.AppSettings.Settings("ConnectionDefault").Value = AConnName
         End If
-        Me.Configuration.Save()
+        ' Full writes every section: Mono's default save (Modified) leaves out a section saved
+        ' before and not changed since, and the file then loses it.
+        Me.Configuration.Save(ConfigurationSaveMode.Full)
 
         ' Atualizando o nome da conexão ativa.
         Me.ActiveConnectionName = AConnName
@@ -128,7 +130,7 @@ Public Class DBStoredConnections
         Dim css As New ConnectionStringSettings(AConnName, AConnString, AProvider)
         ' The new connection becomes active at once, but ConnectionDefault is left unchanged.
         Me.ConnectionSettingsCollection.Add(css)
-        Me.Configuration.Save()
+        Me.Configuration.Save(ConfigurationSaveMode.Full)
 
         ' Atualizando o nome da conexão ativa.
         Me.ActiveConnectionName = AConnName
@@ -140,7 +142,7 @@ Public Class DBStoredConnections
     Public Sub RemoveStoredConnection(ByVal AConnName As String)
         ' The active setting and any cached string in DBConnection are not cleared here.
         Me.ConnectionSettingsCollection.Remove(AConnName)
-        Me.Configuration.Save()
+        Me.Configuration.Save(ConfigurationSaveMode.Full)
     End Sub
 
     Public Sub Salvar()

@@ -727,10 +727,10 @@ Public Class DBUtils
             Dim Retorno As String = ""
 
             For Each Field As String In AListFiels
-                ' Each value goes into the filter as its plain text, with no quotes or escaping.
-                ' For example, fields "A;B" on a row with A=1 and B=2 give "A = 1  AND B = 2 "
+                ' Each value goes into the filter as a literal (DBConst: text quoted with quotes doubled).
+                ' For example, fields "A;B" on a row with A=1 and B="x" give "A = 1  AND B = 'x' "
                 ' once the cut below is applied.
-                Retorno = Retorno & Field & " = " & ARow(Field) & "  AND "
+                Retorno = Retorno & Field & " = " & New DBConst(ARow(Field)).GetText() & "  AND "
             Next
 
             ' The appended "  AND " is six characters long, but only five are removed, so a single
@@ -817,7 +817,8 @@ Public Class DBUtils
             Case "System.Data.SqlClient", "System.Data.SqlServerCe.3.5", "FirebirdSql.Data.FirebirdClient"
                 Return " DATEDIFF(" & DBUtils.GetDBIntervaloData(DBIntervaloData.Dia) & ", " & AStartDateField & ", " & AEndDateField & ") "
             Case "MySql.Data.MySqlClient"
-                Return " DATEDIFF(" & AStartDateField & "," & AEndDateField & ") "
+                ' MySQL's DATEDIFF(a, b) is a - b, so the end date goes first to count from start to end.
+                Return " DATEDIFF(" & AEndDateField & "," & AStartDateField & ") "
             Case Else
                 Return ""
         End Select
