@@ -18,7 +18,7 @@ Namespace Devices.Scanner
         Public Sub New(Optional ByVal AStrExtension As TipoImagem = TipoImagem.BMP)
             FPathImg = My.Computer.FileSystem.SpecialDirectories.Temp
             Me.SetExtension(AStrExtension)
-            FPathImg = FPathImg & "\imagem." & FNomExt
+            FPathImg = IO.Path.Combine(FPathImg, "imagem." & FNomExt)
         End Sub
 
         ''' <summary>
@@ -220,8 +220,8 @@ Namespace Devices.Scanner
 
         Public Sub Clear()
             FImagem = Nothing
-            FPathImg = Nothing
             If My.Computer.FileSystem.FileExists(FPathImg) Then My.Computer.FileSystem.DeleteFile(FPathImg)
+            FPathImg = Nothing
         End Sub
 
     End Class
