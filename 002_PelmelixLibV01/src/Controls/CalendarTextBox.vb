@@ -80,7 +80,8 @@ Public Class CalendarTextBox
     End Sub
 
     Private Sub MaskedBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskedBox.TextChanged
-        Dim lDate As String = MaskedBox.Text.Trim
+        ' The provider gives the digits also where Mono's Text is the displayed "dd/MM/yyyy".
+        Dim lDate As String = MaskedBox.MaskedTextProvider.ToString(False, False).Trim
         ' The flag stops DateTimePicker_ValueChanged from writing the picker value back into the
         ' text while this handler sets it; every exit below must reset it.
         FDateChanging = True
@@ -95,16 +96,17 @@ Public Class CalendarTextBox
 
         ' The text holds only the digits, so "25/12/2023" reads as "25122023": day 25, month 12,
         ' year 2023.
-        Dim lDia As Integer = Integer.Parse(MaskedBox.Text.Substring(0, 2))
-        Dim lMes As Integer = Integer.Parse(MaskedBox.Text.Substring(2, 2))
-        Dim lAno As Integer = Integer.Parse(MaskedBox.Text.Substring(4, 4))
+        Dim lDia As Integer = Integer.Parse(lDate.Substring(0, 2))
+        Dim lMes As Integer = Integer.Parse(lDate.Substring(2, 2))
+        Dim lAno As Integer = Integer.Parse(lDate.Substring(4, 4))
 
         ' Year and month are checked first because Date.DaysInMonth throws for a year outside
         ' 1-9999 or a month outside 1-12; OrElse stops at the first failing test.
         If lAno > DateTimePicker.MaxDateTime.Year OrElse lAno < DateTimePicker.MinDateTime.Year OrElse _
             lMes > 12 OrElse lMes < 1 OrElse _
             lDia > Date.DaysInMonth(lAno, lMes) OrElse lDia < 1 Then
-            MaskedBox.Clear()
+            ' Cleared after this handler: Mono's box keeps showing a text set inside TextChanged.
+            MaskedBox.BeginInvoke(New MethodInvoker(AddressOf MaskedBox.Clear))
             FDateChanging = False
             Return
         End If

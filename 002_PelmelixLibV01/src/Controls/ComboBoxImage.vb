@@ -167,12 +167,13 @@ Public Property NothingImage() As Image
                 e.DrawBackground()
 
                 ' ComparacaoMember must name a column of the bound rows. A DBNull cell uses
-                ' DBNullImage and DBNulltext. If DBNullImage is Nothing, neither image nor text is
-                ' drawn for the row.
+                ' DBNullImage and DBNulltext. If DBNullImage is Nothing, the row gets DefaultImage
+                ' and its own text.
                 If dRow(Me.FCampo) Is DBNull.Value Then
                     If FDBNullImage Is Nothing Then
                         lImagemEncontrada = False
                     Else
+                        lImagemEncontrada = True
                         e.Graphics.DrawImage(Me.DBNullImage, e.Bounds.Left, e.Bounds.Top, FWidthImage, FheightImage)
                         ' Text x is WidthImage + EspacamentoImageTexto and is not offset by
                         ' e.Bounds.Left. With the defaults, text starts at 16 + 5 = 21.
@@ -186,6 +187,7 @@ Public Property NothingImage() As Image
                     If Me.FNothingImage Is Nothing Then
                         lImagemEncontrada = False
                     Else
+                        lImagemEncontrada = True
                         e.Graphics.DrawImage(Me.FNothingImage, e.Bounds.Left, e.Bounds.Top, FWidthImage, FheightImage)
                         e.Graphics.DrawString(Me.FNothingText, Font, Me.FBrushes, FWidthImage + EspacamentoImageTexto, e.Bounds.Top)
                     End If
@@ -194,11 +196,11 @@ Public Property NothingImage() As Image
 
                 If Not AchouValorDBNull Then
                     For Each imgValue As ImageValue In Me.FListImages
-                        lImagemEncontrada = True
                         ' Object = Object is compared late-bound, so an entry with Integer 1
                         ' matches a Decimal 1 cell. The first matching entry wins because of the
                         ' Exit For below, so among duplicate values the one added first is used.
                         If imgValue.value = dRow(Me.FCampo) Then
+                            lImagemEncontrada = True
                             ' DrawItemState is a flags value and Select Case matches only exact
                             ' values. A combined state such as Selected Or Focus falls to Case
                             ' Else, so the selected brush is used only when the state is exactly
@@ -241,7 +243,7 @@ Public Property NothingImage() As Image
                     Next
 
                 End If
-                If lImagemEncontrada Then
+                If Not lImagemEncontrada Then
                     Select Case e.State
                         Case DrawItemState.Default
                             If Me.FDefaultImage IsNot Nothing Then

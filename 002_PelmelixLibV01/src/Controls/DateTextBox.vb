@@ -46,16 +46,18 @@ Public Class DateTextBox
     Private Sub ParseDate()
         ' Text holds digits only, as the mask format drops prompt and literals, so a full entry is
         ' ddMMyyyy in 8 characters. Fewer than 8 leaves no date, which is Date.MinValue.
-        Dim LsValor As String = MaskedBox.Text.Trim
+        ' The provider gives those digits also inside TextChanged, where Mono's Text is the
+        ' displayed "dd/MM/yyyy" with prompts.
+        Dim LsValor As String = MaskedBox.MaskedTextProvider.ToString(False, False).Trim
         If LsValor.Length < 8 Then
             FDataInterna = Nothing
             Exit Sub
         End If
 
         Dim LiDia, LiMes, LiAno As Integer
-        LiDia = Integer.Parse(MaskedBox.Text.Substring(0, 2))
-        LiMes = Integer.Parse(MaskedBox.Text.Substring(2, 2))
-        LiAno = Integer.Parse(MaskedBox.Text.Substring(4, 4))
+        LiDia = Integer.Parse(LsValor.Substring(0, 2))
+        LiMes = Integer.Parse(LsValor.Substring(2, 2))
+        LiAno = Integer.Parse(LsValor.Substring(4, 4))
         ' These checks run first so that New Date is never handed an out-of-range day, month or
         ' year and cannot throw.
         If LiAno < 1 OrElse LiMes < 1 OrElse LiMes > 12 OrElse LiDia < 1 OrElse LiDia > Date.DaysInMonth(LiAno, LiMes) Then
@@ -129,7 +131,7 @@ Public Class DateTextBox
     Private Sub MaskedBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskedBox.TextChanged
         ' The event fires only once all 8 digits are in, and it still fires when ParseDate rejects
         ' the date and stores Date.MinValue.
-        If Me.MaskedBox.Text.Trim.Length < 8 Then
+        If Me.MaskedBox.MaskedTextProvider.ToString(False, False).Trim.Length < 8 Then
             Exit Sub
         End If
 

@@ -26,7 +26,12 @@ Public Class DocTextBox
     Public Property Mask() As String
         Set(ByVal Value As String)
             FMask = Value
+            ' Mono's MaskedTextBox drops the text and resets TextMaskFormat when the mask changes,
+            ' so the digits are put back under the designer's format.
+            Dim LDigitos As String = Me.MaskedBox.Text
             Me.MaskedBox.Mask = FMask
+            Me.MaskedBox.TextMaskFormat = MaskFormat.ExcludePromptAndLiterals
+            Me.MaskedBox.Text = LDigitos
         End Set
         Get
             Return FMask
@@ -161,7 +166,8 @@ Public Class DocTextBox
     End Sub
 
     Sub Copy()
-        MaskedBox.Copy()
+        ' As Ctrl+C above: the digits, also where MaskedTextBox.Copy ignores CutCopyMaskFormat (Mono).
+        Clipboard.SetDataObject(MaskedBox.Text)
     End Sub
 
     Private Sub ClearMask()

@@ -88,7 +88,7 @@ Namespace Controls
                 Dim V01 As CheckBoxState = 0
 
                 For Each TN As TreeNode In Parent.Nodes
-                    Dim TNP As TreeNodePlus = TN
+                    Dim TNP As TreeNodePlus = TryCast(TN, TreeNodePlus)
 
                     If TNP IsNot Nothing Then
                         ' Sibling states are OR-ed together. Once the result is Indeterminate, the
@@ -134,7 +134,7 @@ Namespace Controls
 
         Public Sub AtualizaNosRelacionados()
 
-            Dim TVP As TreeViewPlus = TreeView
+            Dim TVP As TreeViewPlus = TryCast(TreeView, TreeViewPlus)
 
             If TVP IsNot Nothing AndAlso TVP.CheckBoxes AndAlso TVP.UsarTresEstados Then
                 ' BeginUpdate and EndUpdate keep the tree from repainting for each node changed
@@ -170,7 +170,7 @@ Namespace Controls
 
         Private Sub AtualizaNoPai(AIsStartingPoint As Boolean)
 
-            Dim TNPPai As TreeNodePlus = Parent
+            Dim TNPPai As TreeNodePlus = TryCast(Parent, TreeNodePlus)
 
             If TNPPai IsNot Nothing Then
 

@@ -8,6 +8,10 @@ Namespace Controls
 
         Private FUsarTresEstados As Boolean = True
 
+        Public Sub New()
+            InitializeComponent()
+        End Sub
+
         <Category("Behavior"),
         Description("Flag indicando se a TreeView usará nós de três estados ou não"),
         DefaultValue(True),

@@ -35,14 +35,16 @@ Namespace Controls
         End Property
 
         Protected Overrides Sub OnSelectedIndexChanged(e As System.EventArgs)
-            ' Repeated notifications for the same index are ignored, so each change raises the
-            ' events once.
-            If SelectedIndex = FOldIndex Then
+            ' The notification of a cancelled change putting the old index back is dropped first,
+            ' so the flag cannot outlive it and swallow the next change.
+            If FIndexChanging Then
+                FIndexChanging = False
                 Return
             End If
 
-            If FIndexChanging Then
-                FIndexChanging = False
+            ' Repeated notifications for the same index are ignored, so each change raises the
+            ' events once.
+            If SelectedIndex = FOldIndex Then
                 Return
             End If
 
@@ -90,10 +92,6 @@ Namespace Controls
             End Get
             Set(value As Object)
                 Call SelectItemByValue(value)
-
-                If SelectedIndex > -1 Then
-                    Me.ItemValue(SelectedIndex) = value
-                End If
             End Set
         End Property
 
