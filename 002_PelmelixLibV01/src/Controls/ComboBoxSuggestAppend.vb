@@ -134,8 +134,8 @@ Public Class ComboBoxSuggestAppend
                         For Each Field As String In FieldsTable1.Split(",;|".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                             qb.AddField(Field)
                         Next
+                        If Not String.IsNullOrWhiteSpace(FieldCod) Then qb.AddField(FieldCod)
                     End If
-                    If Not String.IsNullOrWhiteSpace(FieldCod) Then qb.AddField(FieldCod)
                     If Not String.IsNullOrWhiteSpace(FieldOrder) Then
                         qb.AddSort(FieldOrder, OrderDescending)
                     End If
