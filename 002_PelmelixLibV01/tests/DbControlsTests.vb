@@ -28,7 +28,7 @@ Public Class DbControlsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         FForm.Dispose()
-        TestDatabase.Execute("DROP TABLE IF EXISTS " & FTabela)
+        TestDatabase.Execute("DROP TABLE IF EXISTS " & FTabela & ", i7d_" & FMarca)
         TestDatabase.Execute("DELETE FROM tsequence WHERE NomSequence = @p0", FTabela)
         For Each LId In FPessoas
             TestDatabase.Execute("DELETE FROM tpessoa WHERE NidPessoa = @p0", LId)
@@ -154,6 +154,157 @@ Public Class DbControlsTests
         Assert.Equal(LNid, CInt(TestDatabase.Scalar("SELECT ValSequence FROM tsequence WHERE NomSequence = @p0", FTabela)))
         Assert.Equal(42, LNid)
         Assert.Equal("Cinza|000042", TestDatabase.Scalar("SELECT CONCAT(NomCor, '|', CodCor) FROM " & FTabela & " WHERE NidCor = @p0", LNid))
+    End Sub
+
+    ' ---------------------------------------------------------------- L23
+    Private Shared FProximaPessoa As Integer = 1700000000 + New Random().Next(0, 100000) * 1000
+
+    ''' <summary>Pessoas "marca nome" em tpessoa, com ids desta execução.</summary>
+    Private Function NovasPessoas(ParamArray ANomes() As String) As Integer()
+        Return ANomes.Select(Function(n)
+                                 FProximaPessoa += 1
+                                 FPessoas.Add(FProximaPessoa)
+                                 TestDatabase.Execute("INSERT INTO tpessoa (NidPessoa, NomPessoa) VALUES (@p0, @p1)", FProximaPessoa, FMarca & " " & n)
+                                 Return FProximaPessoa
+                             End Function).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub L23_ComboBoxPessoa_DigitarCarregaEscolheConfereESalva()
+        Dim LIds = NovasPessoas("Maria", "Marcos", "Ana")
+        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
+        Mostrar(LPessoa)
+        LPessoa.InitializeComboBox()
+
+        Teclar(LPessoa.ComboBox, FMarca & " Ma")
+        Assert.Equal({FMarca & " Maria", FMarca & " Marcos"}, Textos(LPessoa.ComboBox))
+        Assert.Equal(FMarca & " Ma", LPessoa.Texto)
+        Assert.Equal(2, LPessoa.NumCoincidencias())
+        Assert.Equal(0, LPessoa.NumIgualdades())
+        Assert.False(LPessoa.IsCadastrado())
+
+        Tecla(LPessoa.ComboBox, Keys.Down)
+        Tecla(LPessoa.ComboBox, Keys.Down)
+        Assert.Equal(LIds(1), LPessoa.Value)
+        Assert.Equal(FMarca & " Marcos", LPessoa.Texto)
+        Assert.Equal(LIds(1), LPessoa.DataRow("NidPessoa"))
+        Assert.Equal(1, LPessoa.NumIgualdades())
+        Assert.True(LPessoa.IsCadastrado())
+
+        LPessoa.CarregaPessoaByNid(LIds(2))
+        Assert.Equal(LIds(2), LPessoa.Value)
+        Assert.Equal(FMarca & " Ana", LPessoa.Texto)
+
+        LPessoa.Texto = FMarca & " Zélia "
+        Assert.Equal(0, LPessoa.NumCoincidencias())
+        Assert.False(LPessoa.IsCadastrado())
+        Dim LAntes = CInt(If(TestDatabase.Scalar("SELECT ValSequence FROM tsequence WHERE NomSequence = 'tpessoa'"), 0))
+        Dim LNova = LPessoa.SalvarInfo()
+        FPessoas.Add(LNova)
+        Assert.True(LNova > LAntes)
+        Assert.Equal(FMarca & " Zélia", TestDatabase.Scalar("SELECT NomPessoa FROM tpessoa WHERE NidPessoa = @p0", LNova))
+        LPessoa.Texto = FMarca & " Zélia"
+        Assert.True(LPessoa.IsCadastrado())
+    End Sub
+
+    ''' <summary>Desenha o item AIndex da lista num bitmap do tamanho do item; diz se há tinta nas colunas AXs.</summary>
+    Private Shared Function TintaNoItem(ACombo As ComboBox, AIndex As Integer, AXs As IEnumerable(Of Integer)) As Boolean
+        Using LBmp As New Bitmap(ACombo.Width, 16), LG = Graphics.FromImage(LBmp)
+            LG.Clear(Color.White)
+            GetType(ComboBox).GetMethod("OnDrawItem", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ACombo,
+                New Object() {New DrawItemEventArgs(LG, ACombo.Font, New Rectangle(0, 0, ACombo.Width, 16), AIndex, DrawItemState.None)})
+            Return AXs.Any(Function(x) Enumerable.Range(0, 16).Any(Function(y) LBmp.GetPixel(x, y).R < 128))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub L23_ComboBoxPessoa_JuncaoEEtiquetaDoDiferenciador()
+        Dim LIds = NovasPessoas("Maria", "Marcos", "Mário")
+        TestDatabase.Execute("CREATE TABLE i7d_" & FMarca & " (NidDocPessoa INT NOT NULL PRIMARY KEY, DesCpf VARCHAR(20) NULL)")
+        TestDatabase.Execute("INSERT INTO i7d_" & FMarca & " VALUES (@p0, '12345678900'), (@p1, '')", LIds(0), LIds(1))
+        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .TableJoin = "i7d_" & FMarca, .FieldJoinMaster = "NidPessoa",
+                                                .FieldJoinDetail = "NidDocPessoa", .CampoDiferenciador = "DesCpf", .EtiquetaDiferenciador = "CPF "}
+        Mostrar(LPessoa)
+        LPessoa.InitializeComboBox()
+
+        Teclar(LPessoa.ComboBox, FMarca & " Ma")
+        Assert.Equal({FMarca & " Maria", FMarca & " Marcos"}, Textos(LPessoa.ComboBox))
+        Dim LDireita = Enumerable.Range(LPessoa.ComboBox.Width - 15 * 8, 15 * 8 - 20)
+        Assert.True(TintaNoItem(LPessoa.ComboBox, 0, LDireita))
+        Assert.False(TintaNoItem(LPessoa.ComboBox, 1, LDireita))
+        Assert.True(TintaNoItem(LPessoa.ComboBox, 1, Enumerable.Range(0, 60)))
+    End Sub
+
+    ' ---------------------------------------------------------------- L25
+    <Fact>
+    Public Sub L25_ValueComboBox_PopulaPorTabelaEPorConsultaComEmBranco()
+        Dim LCombo As New ValueComboBox With {.Width = 200}
+        Mostrar(LCombo)
+
+        LCombo.Popula(FTabela, "NomCor", "NidCor", AAddRegistroVazio:=True)
+        Assert.Equal({"", "Amarelo", "Azul", "Verde", "Vermelho", "Violeta"}, Textos(LCombo))
+        LCombo.Focus()
+        Tecla(LCombo, Keys.Down)
+        Assert.Null(LCombo.SelectedItemValue)
+        Tecla(LCombo, Keys.Down)
+        Assert.Equal(4, LCombo.SelectedItemValue)
+        Assert.Equal("Amarelo", LCombo.Text)
+
+        LCombo.Popula(FTabela, "SigCor", "NidCor", "NidCor DESC")
+        Assert.Equal({"VI", "AM", "VM", "AZ", "VD"}, Textos(LCombo))
+
+        Dim LConsulta As New DBQueryBuilder(FTabela)
+        LConsulta.AddFilter("NomCor", "V", CompareOperator.Starts)
+        LConsulta.AddSort("NomCor")
+        LCombo.Popula(LConsulta, "NomCor", "NidCor")
+        Assert.Equal({"Verde", "Vermelho", "Violeta"}, Textos(LCombo))
+        LCombo.Popula(LConsulta, "NidCor", Function(r) r("SigCor") & " - " & r("NomCor"), AAddRegistroVazio:=True)
+        Assert.Equal({"", "VD - Verde", "VM - Vermelho", "VI - Violeta"}, Textos(LCombo))
+        LCombo.SelectedItemValue = 3
+        Assert.Equal("VM - Vermelho", LCombo.Text)
+    End Sub
+
+    ' ---------------------------------------------------------------- L26
+    ''' <summary>A subclasse do programa: diz a coluna chave e busca a linha ao validar a caixa.</summary>
+    Private Class SelecaoDeCores
+        Inherits ComboSelectionEntity
+        Private ReadOnly FTabela As String
+
+        Public Sub New(ATabela As String)
+            FTabela = ATabela
+            FKeyColumn = "NidCor"
+            ConfigDataTable({New DataColumn("NidCor", GetType(Integer)), New DataColumn("NomCor", GetType(String))})
+        End Sub
+
+        Private Sub Validando(sender As Object) Handles MyBase.ComboEditValidating
+            GetDataRow(FTabela, "NidCor")
+        End Sub
+
+        Public ReadOnly Property Botao(ATexto As String) As Button
+            Get
+                Return pnlButtons.Controls.OfType(Of Button)().Single(Function(b) b.Text = ATexto)
+            End Get
+        End Property
+    End Class
+
+    <Fact>
+    Public Sub L26_ComboSelectionEntity_ChaveDigitadaPoeALinhaNaLista()
+        Dim LSel As New SelecaoDeCores(FTabela)
+        Mostrar(LSel)
+
+        Teclar(LSel.ComboEdit.TextBox, "3")
+        Clicar(LSel.Botao(">"))
+        Teclar(LSel.ComboEdit.TextBox, "5")
+        Clicar(LSel.Botao(">"))
+        Assert.Equal({3, 5}, LSel.GetList())
+        Assert.Equal({"Vermelho", "Violeta"}, LSel.DataTable.Rows.Cast(Of DataRow).Select(Function(r) r("NomCor")))
+        Assert.Equal("", LSel.ComboEdit.TextBox.Text)
+
+        Teclar(LSel.ComboEdit.TextBox, "99")
+        Clicar(LSel.Botao(">"))
+        Assert.Null(LSel.ChosenRow)
+        Assert.Equal({3, 5}, LSel.GetList())
+        Assert.Equal("NidCor IN(0,3,5)", LSel.GetSQLFilter("NidCor"))
     End Sub
 
 End Class
