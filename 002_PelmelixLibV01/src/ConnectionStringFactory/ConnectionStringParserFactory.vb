@@ -38,11 +38,11 @@ Namespace ConnectionStringFactory
 
         Public Function GetConnectionString() As String
             ' Only the exact name System.Data.OracleClient takes this path. It emits five keys in
-            ' a fixed order, passes the password through Crypt.Encrypt, and drops any other key.
+            ' a fixed order, the password as the parser's setter stored it, and drops any other key.
             If Me.ProviderName = "System.Data.OracleClient" Then
                 Return "Data Source=" & Me.DBConnectionStringBuilder("Data Source") & ";" & _
                        "User ID=" & Me.DBConnectionStringBuilder("User ID") & ";" & _
-                       "Password=" & Pelmelix.Lib.V01.Security.Crypt.Encrypt(CStr(Me.DBConnectionStringBuilder("Password"))) & ";" & _
+                       "Password=" & Me.DBConnectionStringBuilder("Password") & ";" & _
                        "Persist Security Info=" & Me.DBConnectionStringBuilder("Persist Security Info") & ";" & _
                        "Unicode=" & Me.DBConnectionStringBuilder("Unicode")
             Else

@@ -58,7 +58,7 @@ Partial Class FirebirdConnectionEntity
         Me.cmbServerType.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbServerType.FormattingEnabled = True
-        Me.cmbServerType.Items.AddRange(New Object() {"Embutido", "Servidor"})
+        Me.cmbServerType.Items.AddRange(New Object() {"Servidor", "Embutido"})
         Me.cmbServerType.Location = New System.Drawing.Point(133, 98)
         Me.cmbServerType.Name = "cmbServerType"
         Me.cmbServerType.Size = New System.Drawing.Size(119, 21)

@@ -28,8 +28,8 @@ Public Class FirebirdConnectionEntity
     End Property
     Public Property ServerType() As Integer
         Get
-            ' Returns the item index: 0 for "Embutido", 1 for "Servidor", -1 while nothing is
-            ' selected.
+            ' Returns the item index, as FirebirdClient's ServerType: 0 for "Servidor", 1 for
+            ' "Embutido", -1 while nothing is selected.
             Return cmbServerType.SelectedIndex
         End Get
         Set(ByVal value As Integer)
@@ -48,8 +48,8 @@ Public Class FirebirdConnectionEntity
         Me.Database = String.Empty
         Me.User = String.Empty
         Me.Password = String.Empty
-        ' Index 1 is the second item, "Servidor", so cleared fields default to server mode.
-        Me.ServerType = 1
+        ' Index 0 is the first item, "Servidor", so cleared fields default to server mode.
+        Me.ServerType = 0
     End Sub
 
 #End Region
