@@ -93,8 +93,8 @@ Public Class ConnectionPanelsTests
         Dim LStored = DBStoredConnections.Instance()
         Dim LAtiva = LStored.ActiveConnectionName
         Dim LNome = "i5_" & Guid.NewGuid().ToString("N")
-        LStored.AddStoredConnection(LNome, LEscrita, AProvider)
         Try
+            LStored.AddStoredConnection(LNome, LEscrita, AProvider)
             Dim LDecifrada As New System.Data.Common.DbConnectionStringBuilder() With {
                 .ConnectionString = DBConnection.GetDecryptedConnectionString(DBConnection.ConnectionString(LNome), LNome)}
             Assert.Equal("N0va senh@", CStr(LDecifrada(ASenhaDecifrada)))
