@@ -13,14 +13,14 @@ Public Class PrintPreviewDialogPlus
     Private Shared FPreviewType As Type = GetType(PrintPreviewControl)
     Private Shared FDialogType As Type = GetType(PrintPreviewDialog)
     ''' <summary>
-    ''' These fields are read by their private framework names through reflection. If a name does
-    ''' not match, GetField returns Nothing and the first use fails.
+    ''' These fields are read by their private framework names through reflection: .NET's, else
+    ''' Mono's (page_infos, pageUpDown). Mono has no toolStrip1 but a ToolBar.
     ''' </summary>
-    Private Shared FPageInfoField As Reflection.FieldInfo = FPreviewType.GetField("pageInfo", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+    Private Shared FPageInfoField As Reflection.FieldInfo = If(FPreviewType.GetField("pageInfo", FLAGS), FPreviewType.GetField("page_infos", FLAGS))
 
 
     Private Shared FToolbarField As Reflection.FieldInfo = FDialogType.GetField("toolStrip1", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-    Private Shared FPageCounterField As Reflection.FieldInfo = FDialogType.GetField("pageCounter", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+    Private Shared FPageCounterField As Reflection.FieldInfo = If(FDialogType.GetField("pageCounter", FLAGS), FDialogType.GetField("pageUpDown", FLAGS))
 
 
     Private FDefaultPrinterName As String
@@ -52,10 +52,18 @@ Public Class PrintPreviewDialogPlus
 
     Public Sub New()
 
+        InitializeComponent()
         FromPage = 1
-        FToolStrip = FToolbarField.GetValue(Me)
+        FInnerDocument = New Printing.PrintDocument
+        AddHandler FInnerDocument.PrintPage, AddressOf InnerDocumentPrintPage
+        AddHandler FInnerDocument.BeginPrint, AddressOf InnerDocumentBeginPrint
         ' Raised so the page counter can reach pages beyond its default maximum.
         DirectCast(FPageCounterField.GetValue(Me), NumericUpDown).Maximum = 9999
+        If FToolbarField Is Nothing Then
+            AddToolBarButtons(Controls.OfType(Of ToolBar)().First())
+            Return
+        End If
+        FToolStrip = FToolbarField.GetValue(Me)
 
         Dim VBtnConfig As New ToolStripButton
         With VBtnConfig
@@ -78,10 +86,21 @@ Public Class PrintPreviewDialogPlus
         AddHandler VBtnConfig.Click, AddressOf ConfigButtonClick
         AddHandler VBtnPrint.Click, Sub(a, b) PrintButtonClick()
 
-        FInnerDocument = New Printing.PrintDocument
-        AddHandler FInnerDocument.PrintPage, AddressOf InnerDocumentPrintPage
-        AddHandler FInnerDocument.BeginPrint, AddressOf InnerDocumentBeginPrint
+    End Sub
 
+    ''' <summary>
+    ''' Mono's dialog: the first button of its ToolBar prints nothing itself, so here it prints by
+    ''' replay; the config button goes after zoom, as on .NET.
+    ''' </summary>
+    Private Sub AddToolBarButtons(AToolBar As ToolBar)
+        AToolBar.ImageList.Images.Add(My.Resources.Resources.btnPrintSettings)
+        Dim VBtnConfig As New ToolBarButton With {.ImageIndex = AToolBar.ImageList.Images.Count - 1, .ToolTipText = "Configurar impressora"}
+        AToolBar.Buttons.Insert(2, VBtnConfig)
+        AToolBar.Buttons(0).ToolTipText = "Imprimir"
+        AddHandler AToolBar.ButtonClick, Sub(a, b)
+                                             If b.Button Is AToolBar.Buttons(0) Then PrintButtonClick()
+                                             If b.Button Is VBtnConfig Then ConfigButtonClick(a, b)
+                                         End Sub
     End Sub
 
     ''' <summary>
@@ -237,7 +256,11 @@ Public Class PrintPreviewDialogPlus
         ' Orientation is chosen per page from the image shape, so a wider-than-tall page prints
         ' landscape.
         e.PageSettings.Landscape = VImg.Width > VImg.Height
-        e.Graphics.DrawImage(VImg, 0.0F, 0.0F)
+        ' Drawn from a copy: Mono's preview image is still the target of the preview's Graphics, and
+        ' once printed, freeing the two later crashes.
+        Using VCopy As Image = VImg.Clone()
+            e.Graphics.DrawImage(VCopy, 0.0F, 0.0F)
+        End Using
 
         If Document.PrinterSettings.PrintRange = Printing.PrintRange.SomePages Then
             ' FToPage is inclusive and 1-based. FromPage 2 with FToPage 4 prints indices 1, 2 and
