@@ -1,6 +1,7 @@
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.Windows.Forms
+Imports Pelmelix.Lib.V01.Controls
 
 ''' <summary>
 ''' Lê de volta o que a fila PDF do CUPS imprimiu e as imagens de página do preview; trata
@@ -12,12 +13,15 @@ Friend Module ImpressaoTeste
     Private FErro As Exception
     Private FTimer As Timer
 
-    Function NomeUnico(AJob As String) As String
-        Return "i8" & AJob & Guid.NewGuid().ToString("N").Substring(0, 8)
+    ''' <summary>Marca o documento de um teste, para achar o seu PDF entre os de outros.</summary>
+    Function NomeUnico() As String
+        Return "Lote" & New Random().Next(100000, 999999)
     End Function
 
     Function Executar(AProg As String, AArgs As String) As String
-        Using LProc = Process.Start(New ProcessStartInfo(AProg, AArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim LInfo As New ProcessStartInfo(AProg, AArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = System.Text.Encoding.UTF8}
+        LInfo.EnvironmentVariables("OMP_THREAD_LIMIT") = "1"
+        Using LProc = Process.Start(LInfo)
             Dim LSaida = LProc.StandardOutput.ReadToEnd()
             LProc.WaitForExit()
             Return LSaida
@@ -58,18 +62,57 @@ Friend Module ImpressaoTeste
         Return ControlChars.Quote & ATexto & ControlChars.Quote
     End Function
 
-    ''' <summary>O texto de cada página do PDF (pdftotext).</summary>
-    Function TextoDasPaginas(AArq As String) As String()
-        Dim LTexto = Executar("pdftotext", "-layout " & Aspas(AArq) & " -")
-        Return LTexto.Split(ControlChars.FormFeed).Reverse().Skip(1).Reverse().ToArray()
+    ''' <summary>
+    ''' Lê de volta o texto das páginas impressas: cada página do PDF a 300 dpi pelo OCR
+    ''' (tesseract, português). Devolve as palavras, com a página e a posição em centésimos de
+    ''' polegada (as páginas repetidas do preview são imagens a 100 dpi). AModo: o --psm do tesseract,
+    ''' 6 para um bloco de linhas (tabelas), 11 para texto esparso (layouts).
+    ''' </summary>
+    Function PalavrasDoPdf(AArq As String, Optional APaginas As Integer = 999, Optional AModo As Integer = 6) As List(Of PalavraLida)
+        Dim LPasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(AArq) & "_ocr")
+        IO.Directory.CreateDirectory(LPasta)
+        Executar("pdftoppm", "-r 300 -gray -png -l " & APaginas & " " & Aspas(AArq) & " " & Aspas(IO.Path.Combine(LPasta, "p")))
+        Dim LPalavras As New List(Of PalavraLida)
+        Dim LPagina = 0
+        For Each LImagem In IO.Directory.GetFiles(LPasta, "*.png").OrderBy(Function(f) f.Length).ThenBy(Function(f) f)
+            LPagina += 1
+            For Each LLinha In Executar("tesseract", Aspas(LImagem) & " - -l por --psm " & AModo & " tsv").Split(ControlChars.Lf).Skip(1)
+                Dim LCampos = LLinha.Split(ControlChars.Tab)
+                If LCampos.Length < 12 OrElse LCampos(11).Trim() = "" Then Continue For
+                LPalavras.Add(New PalavraLida With {.Pagina = LPagina, .Linha = LCampos(2) & "." & LCampos(3) & "." & LCampos(4),
+                                                    .X = CInt(LCampos(6)) \ 3, .Y = CInt(LCampos(7)) \ 3, .Texto = LCampos(11).Trim()})
+            Next
+        Next
+        IO.Directory.Delete(LPasta, True)
+        Return LPalavras
     End Function
 
-    ''' <summary>Imprime e devolve o texto de cada página do PDF que traz AToken.</summary>
-    Function ImprimirTexto(AImprimir As Action, AToken As String) As String()
-        Dim LArq = ImprimirPdf(AImprimir, Function(a) TextoDasPaginas(a).Any(Function(t) t.Contains(AToken)))
-        Dim LPaginas = TextoDasPaginas(LArq)
-        IO.File.Delete(LArq)
-        Return LPaginas
+    ''' <summary>O texto lido de cada página: uma linha de texto por linha que o OCR achou.</summary>
+    Function TextoDoPdf(AArq As String) As String()
+        Dim LPalavras = PalavrasDoPdf(AArq)
+        Return Enumerable.Range(1, If(LPalavras.Count = 0, 0, LPalavras.Max(Function(p) p.Pagina))).
+            Select(Function(n) String.Join(ControlChars.Lf, LPalavras.Where(Function(p) p.Pagina = n).GroupBy(Function(p) p.Linha).
+                Select(Function(l) String.Join(" ", l.Select(Function(p) p.Texto))))).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Abre o preview com AMostrar (modal); quando ele tem as páginas, passa as imagens a AoVer,
+    ''' clica imprimir (repetição das imagens) e o fecha. Devolve o PDF impresso que traz AToken.
+    ''' </summary>
+    Function ImprimirPeloPreview(AMostrar As Action, AToken As String, Optional AoVer As Action(Of Image()) = Nothing) As String
+        Return ImprimirPdf(Sub()
+                               AoAbrir(Function(f) TypeOf f Is PrintPreviewDialogPlus,
+                                       Sub(f)
+                                           Dim LImagens = ImagensDoPreview(f)
+                                           AoVer?.Invoke(LImagens)
+                                           ClicarNaBarra(f, "Imprimir")
+                                           f.Close()
+                                       End Sub)
+                               AMostrar()
+                               VerificarErro()
+                           End Sub,
+                           Function(a) Executar("pdfimages", "-list " & Aspas(a)).Contains("image") AndAlso
+                                       PalavrasDoPdf(a, 1).Any(Function(p) p.Texto.Contains(AToken)))
     End Function
 
     ''' <summary>Cada página do PDF como imagem, a ADpi pontos por polegada (pdftoppm).</summary>
@@ -172,3 +215,8 @@ Friend Module ImpressaoTeste
     End Sub
 
 End Module
+
+Friend Class PalavraLida
+    Public Pagina, X, Y As Integer
+    Public Linha, Texto As String
+End Class

@@ -1,15 +1,22 @@
 Imports System.Drawing
 Imports System.Drawing.Printing
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports Pelmelix.Lib.V01.Controls
 Imports Pelmelix.Lib.V01.Formatter
+Imports Pelmelix.Lib.V01.Output
 Imports Pelmelix.Lib.V01.Reports
 
+''' <summary>
+''' Relatórios e impressão (jobs L31, L33-L36, L39, L40). Sob o Mono um PrintDocument impresso
+''' direto na fila põe o texto fora do lugar (libgdiplus), então os relatórios são impressos como
+''' o host faz: pelo preview, que repete as imagens das páginas; o texto impresso é lido pelo OCR.
+''' </summary>
 Public Class ReportsTests
 
     ''' <summary>Um documento de 3 páginas; a página n leva a marca n e o texto "Página n".</summary>
-    Private Function DocumentoDeTresPaginas(ANome As String) As PrintDocument
-        Dim LDoc As New PrintDocument With {.DocumentName = ANome}
+    Private Function DocumentoDeTresPaginas() As PrintDocument
+        Dim LDoc As New PrintDocument
         Dim LPagina = 0
         AddHandler LDoc.BeginPrint, Sub() LPagina = 0
         AddHandler LDoc.PrintPage, Sub(s, e)
@@ -30,7 +37,7 @@ Public Class ReportsTests
     <InlineData(2, 0, 0, "1,2,3,1,2,3")>
     <InlineData(1, 2, 3, "2,3")>
     Public Sub L36_PreviewImprimeRepetindoAsPaginas(ACopias As Integer, ADe As Integer, AAte As Integer, AEsperado As String)
-        Using LDoc = DocumentoDeTresPaginas(NomeUnico("L36")), LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
+        Using LDoc = DocumentoDeTresPaginas(), LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
             Assert.True(LDialogo.UseAntiAlias)
             LDialogo.Show()
             Assert.Equal({1, 2, 3}, ImagensDoPreview(LDialogo).Select(Function(i) Marca(i, 1)))
@@ -61,6 +68,134 @@ Public Class ReportsTests
             LDeAte(1).Text = AAte.ToString()
         End If
         LCampos.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+    End Sub
+
+    Private Class MaisDezPorCento : Implements ICalculator
+        Public Function Calculate(ARow As DataRow) As Object Implements ICalculator.Calculate
+            Return CDec(ARow("Valor")) * 1.1D
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' L31: PrintDataTable com título, subtítulo, colunas com formatadores e uma calculada, filtro,
+    ''' ordem e sombreado: o preview tem várias páginas, e o que se imprime delas traz cabeçalho,
+    ''' só as linhas do filtro, na ordem pedida, e o rodapé com o número de cada página.
+    ''' </summary>
+    <Fact>
+    Public Sub L31_PrintDataTableMostraEImprimeAsPaginas()
+        Dim LToken = NomeUnico()
+        Dim LTabela As New DataTable
+        LTabela.Columns.Add("Codigo", GetType(Integer))
+        LTabela.Columns.Add("Nome", GetType(String))
+        LTabela.Columns.Add("CPF", GetType(Long))
+        LTabela.Columns.Add("Valor", GetType(Decimal))
+        LTabela.Columns.Add("Ativo", GetType(Boolean))
+        For LCodigo = 1 To 120
+            LTabela.Rows.Add(LCodigo, "Cliente " & LCodigo.ToString("000"), 12345678900L + LCodigo, 1000.5D * LCodigo, LCodigo Mod 5 <> 0)
+        Next
+        Dim LRelatorio As New PrintDataTable With {.DataTable = LTabela, .Title = "Clientes " & LToken, .SubTitle = "Ativos por nome",
+                                                   .Filter = "Ativo = True", .Sort = "Nome DESC", .ImproveView = True}
+        LRelatorio.PrintColumns.Add(New PrintColumn("Código", 60, "Codigo"))
+        LRelatorio.PrintColumns.Add(New PrintColumn("Nome", 200, "Nome"))
+        LRelatorio.PrintColumns.Add(New PrintColumn("CPF", 120, "CPF", New CPFFormatter))
+        LRelatorio.PrintColumns.Add(New PrintColumn("Valor", 100, "Valor", New MoneyFormatter))
+        LRelatorio.PrintColumns.Add(New PrintColumn("Com 10%", 100, New MaisDezPorCento, New MoneyFormatter))
+        Dim LPreview = 0
+        Dim LCinzas = 0
+        ' O sombreado alterna linhas cinza-claro e brancas até a margem direita.
+        Dim LArq = ImprimirPeloPreview(Sub() LRelatorio.ShowPriviewDialog(), LToken,
+                                       Sub(i)
+                                           LPreview = i.Length
+                                           Dim LPrimeira = New Bitmap(i(0))
+                                           LCinzas = Enumerable.Range(300, 600).Count(Function(y) LPrimeira.GetPixel(720, y).ToArgb() = Color.LightGray.ToArgb())
+                                       End Sub)
+
+        Dim LPaginas = TextoDoPdf(LArq)
+        Assert.True(LPreview >= 2)
+        Assert.Equal(LPreview, LPaginas.Length)
+        For LPagina = 1 To LPaginas.Length
+            Assert.Contains("Clientes " & LToken, LPaginas(LPagina - 1))
+            Assert.Matches("Nome\s+CPF\s+Valor\s+Com 10%", LPaginas(LPagina - 1))
+            Assert.Matches("P[áa]g\. " & LPagina & "\b", LPaginas(LPagina - 1))
+        Next
+        Assert.Contains("Ativos por nome", LPaginas(0))
+        Assert.Contains("119 Cliente 119 123.456.790-19 119.059,50 130.965,45", LPaginas(0))
+        ' Só os ativos (um em cada cinco não é), em ordem decrescente de nome. O OCR erra um
+        ' dígito aqui e ali: contam as linhas em que o código e o nome lidos concordam.
+        Dim LCodigos = LPaginas.SelectMany(Function(p) Regex.Matches(p, "(?m)^(\d+) Cliente (\d{3}) ").Cast(Of Match)()).
+            Where(Function(m) CInt(m.Groups(1).Value) = CInt(m.Groups(2).Value)).Select(Function(m) CInt(m.Groups(1).Value)).ToList()
+        Assert.Equal(LCodigos.OrderByDescending(Function(c) c), LCodigos)
+        Assert.DoesNotContain(LCodigos, Function(c) c Mod 5 = 0)
+        Assert.InRange(LCodigos.Distinct().Count(), 80, 96)
+        Assert.InRange(LCinzas, 200, 400)
+        IO.File.Delete(LArq)
+    End Sub
+
+    ''' <summary>Dados de 3 páginas: o cliente e o valor (com formatador) de cada uma.</summary>
+    Private Function DadosDeTresPaginas() As List(Of PrintData)
+        Return {"Ana", "Bruno", "Carla"}.SelectMany(Function(n, i) {New PrintData With {.Page = i, .Name = "Cliente", .Value = n},
+                                                                   New PrintData With {.Page = i, .Name = "Valor", .Value = 1000.5D * (i + 1), .Formatter = New MoneyFormatter}}).ToList()
+    End Function
+
+    Private Function Preto() As Bitmap
+        Dim LImagem As New Bitmap(20, 20)
+        Graphics.FromImage(LImagem).Clear(Color.Black)
+        Return LImagem
+    End Function
+
+    ''' <summary>Se o ponto (em centésimos de polegada) de uma página lida a 50 dpi é escuro.</summary>
+    Private Function Escuro(AImagem As Bitmap, AX As Integer, AY As Integer) As Boolean
+        Return AImagem.GetPixel(AX \ 2, AY \ 2).GetBrightness() < 0.3
+    End Function
+
+    Private Function Clientes(APalavras As List(Of PalavraLida)) As String
+        Return String.Join(",", APalavras.Select(Function(p) Regex.Match(p.Texto, "(Ana|Bruno|Carla)$").Value).Where(Function(c) c <> ""))
+    End Function
+
+    ''' <summary>
+    ''' L33: layout fixo de blocos de texto, dados e figura sobre 3 páginas de dados; cada página
+    ''' sai Copies vezes a mais, todas com o mesmo número de cópias.
+    ''' </summary>
+    <Theory>
+    <InlineData(0, "Ana,Bruno,Carla")>
+    <InlineData(1, "Ana,Ana,Bruno,Bruno,Carla,Carla")>
+    Public Sub L33_LayoutFixoImprimeCadaPaginaComAsCopias(ACopias As Integer, AEsperado As String)
+        Dim LToken = NomeUnico()
+        Dim LLayout As New PrintPageLayout
+        LLayout.PrintItems.Add(New TextBlock With {.Rect = New Rectangle(100, 100, 600, 40), .Label = "Empresa:", .Text = LToken})
+        LLayout.PrintItems.Add(New DataBlock With {.Name = "Cliente", .Rect = New Rectangle(100, 150, 600, 40), .Label = "Cliente:"})
+        LLayout.PrintItems.Add(New DataBlock With {.Name = "Valor", .Rect = New Rectangle(100, 200, 600, 40), .Label = "Valor:"})
+        LLayout.PrintItems.Add(New PictureBlock With {.Picture = Preto(), .Rect = New Rectangle(100, 300, 200, 100)})
+        Using LDoc As New FixedLayoutDocument With {.Copies = ACopias, .DocumentName = LToken, .PageLayout = LLayout, .PageDataList = DadosDeTresPaginas()}
+            Dim LArq = ImprimirPeloPreview(Sub() LDoc.Print(), LToken)
+            Dim LPalavras = PalavrasDoPdf(LArq, AModo:=11)
+            Assert.Equal(AEsperado, Clientes(LPalavras))
+            Assert.Contains(LPalavras, Function(p) p.Texto.EndsWith("3.001,50") AndAlso p.Pagina = AEsperado.Split(","c).Length)
+            Assert.All(ImagensDasPaginas(LArq, 50), Sub(i) Assert.True(Escuro(i, 200, 350) AndAlso Not Escuro(i, 400, 350)))
+            IO.File.Delete(LArq)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' L33: um layout de tabela posiciona suas células na grade (4 colunas de 200, linhas de 100),
+    ''' o documento preenche as de dados a cada página, e são elas as impressas.
+    ''' </summary>
+    <Fact>
+    Public Sub L33_LayoutDeTabelaPosicionaPreencheEImprimeAsCelulas()
+        Dim LToken = NomeUnico()
+        Dim LLayout As New PrintTableLayout(800, 1000, 4, 10)
+        LLayout.PrintItems.Add(New TextCell With {.Column = 0, .Row = 0, .ColSpan = 2, .RowSpan = 1, .Label = "Empresa:", .Text = LToken})
+        LLayout.PrintItems.Add(New DataCell With {.Name = "Cliente", .Column = 2, .Row = 1, .ColSpan = 2, .RowSpan = 1})
+        LLayout.PrintItems.Add(New PictureCell With {.Picture = Preto(), .Column = 1, .Row = 2, .ColSpan = 1, .RowSpan = 2})
+        Using LDoc As New FixedLayoutDocument With {.DocumentName = LToken, .PageLayout = LLayout, .PageDataList = DadosDeTresPaginas()}
+            Dim LArq = ImprimirPeloPreview(Sub() LDoc.Print(), LToken)
+            Dim LPalavras = PalavrasDoPdf(LArq, AModo:=11)
+            Assert.Equal("Ana,Bruno,Carla", Clientes(LPalavras))
+            Assert.All(LPalavras.Where(Function(p) {"Ana", "Bruno", "Carla"}.Contains(p.Texto)),
+                       Sub(p) Assert.True(p.X >= 400 AndAlso p.X < 420 AndAlso p.Y >= 100 AndAlso p.Y < 125, p.Texto & " em " & p.X & "," & p.Y))
+            Assert.All(ImagensDasPaginas(LArq, 50), Sub(i) Assert.True(Escuro(i, 300, 300) AndAlso Not Escuro(i, 100, 300)))
+            IO.File.Delete(LArq)
+        End Using
     End Sub
 
 End Class

@@ -77,7 +77,7 @@ Public class FixedLayoutDocument
 													 Page += 1
 													 CopyCount = 0
 												 End If
-												 e.HasMorePages = (CopyCount < Copies) OrElse (Page < PageCount)
+												 e.HasMorePages = (CopyCount > 0) OrElse (Page <= PageCount)
 											 End Sub
 		If UsePreview Then
 			FPrintPreview.ShowDialog

@@ -8,7 +8,6 @@ Public Class PrintTableLayout
 
 	Property Columns() As List (Of Integer)
 	Property Rows() As List (Of Integer)
-	Property PrintItems() As List(Of IPrintCell)
 
 	''' <summary>
 	''' Splits width and height so that the sizes always add up to the total. Each cell takes what
