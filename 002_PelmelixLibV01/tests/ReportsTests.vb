@@ -198,4 +198,162 @@ Public Class ReportsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' L40: o PrintPage do próprio host usa PrintPage, PrintUtils (cabeçalho e rodapé),
+    ''' PrintColumns e PrintTextBox; o que o preview imprime traz tudo, em duas páginas.
+    ''' </summary>
+    <Fact>
+    Public Sub L40_HostImprimeComOsAuxiliaresDePagina()
+        Dim LToken = NomeUnico()
+        Dim LTabela As New DataTable
+        LTabela.Columns.Add("Produto", GetType(String))
+        LTabela.Columns.Add("Preco", GetType(Decimal))
+        For LItem = 1 To 90
+            LTabela.Rows.Add("Produto " & LItem.ToString("00"), 10.25D * LItem)
+        Next
+        Dim LColunas As New PrintColumns From {New PrintColumn("Produto", 300, "Produto"), New PrintColumn("Preço", 150, "Preco", New MoneyFormatter)}
+        Dim LPagina As New PrintPage
+        Dim LLinha = 0
+        Using LDoc As New PrintDocument, LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
+            AddHandler LDoc.BeginPrint, Sub()
+                                            LLinha = 0
+                                            LPagina.Initialize()
+                                        End Sub
+            AddHandler LDoc.PrintPage, Sub(s, e)
+                                           LPagina.NewPage(e)
+                                           PrintUtils.PrintHeader("Produtos " & LToken, "Tabela de preços", Nothing, LPagina, LColunas)
+                                           ' Guarda lugar para a caixa de observação no fim.
+                                           Do While LLinha < LTabela.Rows.Count AndAlso LPagina.IsPrintable(LColunas.SetTextFromRow(LTabela.Rows(LLinha), e.Graphics) + 100)
+                                               LPagina.NewLine(LColunas.PrintDetail(e, LPagina.MarginLeft, LPagina.YPos))
+                                               LLinha += 1
+                                           Loop
+                                           If LLinha = LTabela.Rows.Count Then
+                                               Call New PrintTextBox().DrawTextBox(e, CInt(LPagina.MarginLeft), CInt(LPagina.YPos) + 20, 400, 60, "Observação", "Preços em reais")
+                                           End If
+                                           PrintUtils.PrintFooter(LPagina)
+                                           e.HasMorePages = LLinha < LTabela.Rows.Count
+                                       End Sub
+            Dim LArq = ImprimirPeloPreview(Sub() LDialogo.ShowDialog(), LToken)
+            Dim LPaginas = TextoDoPdf(LArq)
+            Assert.Equal(2, LPaginas.Length)
+            For LNumero = 1 To 2
+                Assert.Contains("Produtos " & LToken, LPaginas(LNumero - 1))
+                Assert.Matches("Tabela de pre.os", LPaginas(LNumero - 1))
+                Assert.Matches("Produto\s+Pre.o", LPaginas(LNumero - 1))
+                Assert.Matches("P.g\. " & LNumero & "\b", LPaginas(LNumero - 1))
+            Next
+            Assert.Contains("Produto 01 10,25", LPaginas(0))
+            Assert.Contains("Produto 90 922,50", LPaginas(1))
+            Assert.DoesNotMatch("Pre.os em reais", LPaginas(0))
+            Assert.Matches("Observa..o\s+Pre.os em reais", LPaginas(1))
+            ' Os itens seguem em ordem e nenhum se perde na virada de página.
+            Dim LItens = LPaginas.SelectMany(Function(p) Regex.Matches(p, "Produto (\d\d) ").Cast(Of Match)()).Select(Function(m) CInt(m.Groups(1).Value)).ToList()
+            Assert.Equal(LItens.OrderBy(Function(i) i), LItens)
+            Assert.InRange(LItens.Distinct().Count(), 85, 90)
+            IO.File.Delete(LArq)
+        End Using
+    End Sub
+
+    ''' <summary>O total que o chamador passa a OutputManager: soma a coluna Valor.</summary>
+    Private Class SomaDoValor : Implements ITotalLevel
+        Public Soma As Decimal
+        Public Sub Initialize() Implements ITotalLevel.Initialize
+            Soma = 0
+        End Sub
+        Public Sub Accumulate(AArgs As TotalLevelAccumulateArgs) Implements ITotalLevel.Accumulate
+            Soma += CDec(AArgs.Row("Valor"))
+        End Sub
+        Public Sub PrintTotais() Implements ITotalLevel.PrintTotais
+        End Sub
+        Public Sub ZeraTotais() Implements ITotalLevel.ZeraTotais
+            Soma = 0
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' L34: sobre uma tabela ordenada, com quebra por estado (que muda de página) e por cidade, o
+    ''' host recebe cabeçalho, linhas e rodapé de cada grupo, com os totais de cada nível; o rodapé
+    ''' do estado só sai quando ele tem mais de uma cidade.
+    ''' </summary>
+    <Fact>
+    Public Sub L34_OutputManagerEmiteCadaGrupoComTotaisEQuebraDePagina()
+        Dim LTabela As New DataTable
+        LTabela.Columns.Add("Estado", GetType(String))
+        LTabela.Columns.Add("Cidade", GetType(String))
+        LTabela.Columns.Add("Valor", GetType(Decimal))
+        For Each LLinha In {"RJ;Niterói;7", "RJ;Niterói;3", "SP;Campinas;10", "SP;Campinas;20", "SP;Santos;5"}
+            LTabela.Rows.Add(LLinha.Split(";"c))
+        Next
+        Dim LGerente As New OutputManager With {.DataTable = LTabela, .BreakLevels = New BreakLevels From {
+            New BreakLevel("Estado", "Estado", New SomaDoValor) With {.PageBreak = True}, New BreakLevel("Cidade", "Estado,Cidade", New SomaDoValor)}}
+        Dim LPagina As New PrintPage
+        Dim LColunas As New PrintColumns From {New PrintColumn("Cidade", 200, "Cidade"), New PrintColumn("Valor", 100, "Valor")}
+        Dim LSaida As New List(Of String)
+        Dim Emitir = Sub(ATexto As String)
+                         LSaida.Add(LPagina.PageNumber & " " & ATexto)
+                         LPagina.DrawString(CInt(LPagina.MarginLeft), ATexto)
+                         LPagina.NewLine()
+                     End Sub
+        AddHandler LGerente.OnTestEndOfPage, Sub(a) LPagina.SetEndOfPageArgs(a, LColunas)
+        AddHandler LGerente.OnHeaderOutput, Sub(a) Emitir("H" & a.Level & " " & a.Row(a.LevelName).ToString())
+        AddHandler LGerente.OnRowOutput, Sub(a) Emitir("R " & a.Row("Cidade").ToString() & " " & a.Row("Valor").ToString())
+        AddHandler LGerente.OnFooterOutput, Sub(a) Emitir("F" & a.Level & " " & a.Row(a.LevelName).ToString() & " " & DirectCast(a.TotalLevel, SomaDoValor).Soma)
+        Dim LPreview As New PreviewPrintController
+        Using LDoc As New PrintDocument With {.PrintController = LPreview}
+            AddHandler LDoc.BeginPrint, Sub() LGerente.Initialize()
+            AddHandler LDoc.PrintPage, Sub(s, e)
+                                           LPagina.NewPage(e)
+                                           LGerente.NewPage()
+                                           LGerente.Output()
+                                           e.HasMorePages = Not LGerente.EndOfDataTable
+                                       End Sub
+            LDoc.Print()
+        End Using
+        Assert.Equal({"1 H0 RJ", "1 H1 Niterói", "1 R Niterói 7", "1 R Niterói 3", "1 F1 Niterói 10",
+                      "2 H0 SP", "2 H1 Campinas", "2 R Campinas 10", "2 R Campinas 20", "2 F1 Campinas 30",
+                      "2 H1 Santos", "2 R Santos 5", "2 F1 Santos 5", "2 F0 SP 35"}, LSaida)
+        Assert.Equal(2, LPreview.GetPreviewPageInfo().Length)
+    End Sub
+
+    ''' <summary>
+    ''' L35: o usuário clica os links para montar a cadeia de quebras (no máximo 3; clicar de novo
+    ''' tira o nível), e dela saem os BreakLevels e o ORDER BY.
+    ''' </summary>
+    <Fact>
+    Public Sub L35_UsuarioMontaAsQuebrasPelosLinks()
+        Using LForm As New Form, LEntidade As New OutputBreakNodeEntity With {.Dock = DockStyle.Fill}
+            LForm.Controls.Add(LEntidade)
+            Dim LTotal As New SomaDoValor
+            LEntidade.AddOutputBreakNode(New OutputBreakNode("Estado", "Estado", "Estado", "Por estado", LTotal))
+            LEntidade.AddOutputBreakNode(New OutputBreakNode("Cidade", "Estado;Cidade", "Estado;Cidade", "Por cidade", Nothing))
+            LEntidade.AddOutputBreakNode(New OutputBreakNode("Vendedor", "Vendedor", "Vendedor", "Por vendedor", Nothing))
+            LEntidade.AddOutputBreakNode(New OutputBreakNode("Produto", "Produto", "Produto", "Por produto", Nothing))
+            LForm.Show()
+            For Each LNivel In {"Estado", "Cidade", "Vendedor", "Produto", "Estado"}
+                Dim LLink = DirectCast(LEntidade.Controls.Find(LNivel, True).Single(), LinkLabel)
+                ClicarComOMouse(LLink, 5, LLink.Height \ 2)
+            Next
+            ' Produto passou do máximo e foi ignorado; o segundo clique em Estado o tirou da cadeia.
+            Dim LNiveis As New BreakLevels
+            LEntidade.ConfigBreakLevels(LNiveis)
+            Assert.Equal({"Cidade: Estado Cidade", "Vendedor: Vendedor"}, LNiveis.Select(Function(n) n.LevelName & ": " & String.Join(" ", n.Fields)))
+            Assert.Equal(" ORDER BY Estado,Cidade,Vendedor", LEntidade.GetOrderBy())
+            LEntidade.ConfigBreakLevelsWithTotal(LNiveis, LTotal)
+            Assert.Equal({"Total", "Cidade", "Vendedor"}, LNiveis.Select(Function(n) n.LevelName))
+            Assert.Same(LTotal, LNiveis(0).Total)
+        End Using
+    End Sub
+
+    ''' <summary>L39: CarregarImpressoras enche o combo com as filas do CUPS e escolhe a primeira.</summary>
+    <Fact>
+    Public Sub L39_CarregarImpressorasListaAsFilasDoCups()
+        Using LCombo As New ComboBox
+            PrinterUtils.CarregarImpressoras(LCombo)
+            Dim LFilas = Executar("lpstat", "-e").Split(ControlChars.Lf).Where(Function(l) l <> "").ToList()
+            Assert.Contains("PDF", LFilas)
+            Assert.Equal(LFilas.OrderBy(Function(f) f), LCombo.Items.Cast(Of String)().OrderBy(Function(f) f))
+            Assert.Equal(0, LCombo.SelectedIndex)
+        End Using
+    End Sub
+
 End Class

@@ -190,6 +190,15 @@ Friend Module ImpressaoTeste
         Return AControle.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controles(c)))
     End Function
 
+    ''' <summary>Um clique do botão esquerdo do mouse no ponto AX, AY do controle.</summary>
+    Sub ClicarComOMouse(AControle As Control, AX As Integer, AY As Integer)
+        Dim LClique As New MouseEventArgs(MouseButtons.Left, 1, AX, AY, 0)
+        For Each LEvento In {"OnMouseDown", "OnMouseUp"}
+            AControle.GetType().GetMethod(LEvento, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(AControle, {LClique})
+        Next
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>Clica, como o usuário, o botão de dica ATexto da barra do preview.</summary>
     Sub ClicarNaBarra(ADialogo As PrintPreviewDialog, ATexto As String)
         Dim LBarra = ADialogo.Controls.OfType(Of ToolBar)().First()
