@@ -202,8 +202,8 @@ Friend Module ImpressaoTeste
     ''' <summary>Clica, como o usuário, o botão de dica ATexto da barra do preview.</summary>
     Sub ClicarNaBarra(ADialogo As PrintPreviewDialog, ATexto As String)
         Dim LBarra = ADialogo.Controls.OfType(Of ToolBar)().First()
-        Dim LBotao = LBarra.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.ToolTipText = ATexto AndAlso b.Visible)
-        GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(LBarra, {New ToolBarButtonClickEventArgs(LBotao)})
+        Dim LBotao = LBarra.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.ToolTipText = ATexto).Rectangle
+        ClicarComOMouse(LBarra, LBotao.X + LBotao.Width \ 2, LBotao.Y + LBotao.Height \ 2)
     End Sub
 
     ''' <summary>

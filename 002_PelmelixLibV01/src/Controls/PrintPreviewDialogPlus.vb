@@ -95,6 +95,9 @@ Public Class PrintPreviewDialogPlus
     Private Sub AddToolBarButtons(AToolBar As ToolBar)
         AToolBar.ImageList.Images.Add(My.Resources.Resources.btnPrintSettings)
         Dim VBtnConfig As New ToolBarButton With {.ImageIndex = AToolBar.ImageList.Images.Count - 1, .ToolTipText = "Configurar impressora"}
+        ' Add joins the button to the ToolBar, which Mono's Insert leaves out.
+        AToolBar.Buttons.Add(VBtnConfig)
+        AToolBar.Buttons.Remove(VBtnConfig)
         AToolBar.Buttons.Insert(2, VBtnConfig)
         AToolBar.Buttons(0).ToolTipText = "Imprimir"
         AddHandler AToolBar.ButtonClick, Sub(a, b)
