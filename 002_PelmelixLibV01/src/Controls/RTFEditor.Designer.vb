@@ -56,7 +56,7 @@ Partial Class RTFEditor
         Me.OpenFileDialog = New System.Windows.Forms.OpenFileDialog()
         Me.PrintDocument = New System.Drawing.Printing.PrintDocument()
         Me.RichTextBox = New Pelmelix.Lib.V01.Controls.PrintRichTextBox()
-        Me.PrintPreviewDialogPlus = New Pelmelix.Lib.V01.Forms.PrintPreviewDialogPlus()
+        Me.PrintPreviewDialogPlus = New Pelmelix.Lib.V01.Controls.PrintPreviewDialogPlus()
         Me.tstFormat.SuspendLayout()
         Me.tstFonte.SuspendLayout()
         Me.SuspendLayout()
@@ -353,7 +353,7 @@ Partial Class RTFEditor
     Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents PrintDocument As System.Drawing.Printing.PrintDocument
-    Friend WithEvents PrintPreviewDialogPlus As Pelmelix.Lib.V01.Forms.PrintPreviewDialogPlus
+    Friend WithEvents PrintPreviewDialogPlus As Pelmelix.Lib.V01.Controls.PrintPreviewDialogPlus
     Friend WithEvents btnMarcadores As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
     Public WithEvents btnMacros As System.Windows.Forms.ToolStripSplitButton
