@@ -100,7 +100,7 @@ Public Class RTFUtils
 
     Public Shared Sub TrocarCor(ARichTextBox As PrintRichTextBox, AlblColor As Label)
         Dim Dialog As New ColorDialog
-        Dialog.ShowDialog()
+        If Dialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
         AlblColor.ForeColor = Dialog.Color
         ARichTextBox.SelectionColor = Dialog.Color
     End Sub

@@ -264,7 +264,7 @@ Public Class RTFEditor
     End Sub
 
     Private Sub lblColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblColor.Click
-        Me.ColorDialog.ShowDialog()
+        If Me.ColorDialog.ShowDialog() <> DialogResult.OK Then Return
         Me.lblColor.ForeColor = Me.ColorDialog.Color
         RichTextBox.SelectionColor = Me.ColorDialog.Color
     End Sub
@@ -358,13 +358,13 @@ Public Class RTFEditor
         End Try
     End Sub
 
-    Private Sub BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs)
+    Private Sub BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles PrintDocument.BeginPrint
         ' Reset before every print or preview pass so that each pass starts again from the first
         ' character.
         FFirstCharOnPage = 0
     End Sub
 
-    Private Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument.PrintPage
         ' FormatRange returns the index of the first character that did not fit on this page. That
         ' index becomes the start of the next page, and printing stops once it reaches TextLength.
         FFirstCharOnPage = RichTextBox.FormatRange(False, e, FFirstCharOnPage, RichTextBox.TextLength)
@@ -377,7 +377,7 @@ Public Class RTFEditor
     End Sub
 
 
-    Private Sub EndPrint(ByVal sender As Object, ByVal e As PrintEventArgs)
+    Private Sub EndPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles PrintDocument.EndPrint
         ' Runs once after the last page, closing the series of per-page FormatRange calls.
         RichTextBox.FormatRangeDone()
     End Sub

@@ -1,0 +1,293 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports Pelmelix.Lib.V01
+Imports Pelmelix.Lib.V01.Controls
+
+''' <summary>
+''' Editor de texto rico (L37) e RTFUtils (L38) num Form sob Xvfb: o texto digitado, as barras
+''' clicadas com o mouse, os diálogos (cor, arquivo, mensagem, preview) respondidos de um timer.
+''' </summary>
+Public Class RTFEditorTests
+    Implements IDisposable
+
+    Private ReadOnly FForm As New Form With {.Size = New Size(900, 500)}
+    Private ReadOnly FEditor As New RTFEditor With {.Dock = DockStyle.Fill}
+    Private ReadOnly FCaixa As PrintRichTextBox = FEditor.RichTextBox
+
+    Public Sub New()
+        FCaixa.Font = New Font("DejaVu Sans", 10)
+        FForm.Controls.Add(FEditor)
+        FForm.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FForm.Dispose()
+    End Sub
+
+    Private Shared Sub Mensagem(AControle As Control, AMsg As Integer, AWParam As Integer, ALParam As Integer)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AControle,
+            New Object() {Message.Create(AControle.Handle, AMsg, New IntPtr(AWParam), New IntPtr(ALParam))})
+    End Sub
+
+    ''' <summary>Digita no controle: um WM_CHAR por caractere.</summary>
+    Private Shared Sub Digitar(AControle As Control, ATexto As String)
+        AControle.Focus()
+        For Each LC In ATexto
+            Mensagem(AControle, &H102, AscW(LC), 0)
+        Next
+    End Sub
+
+    ''' <summary>O mouse vai ao ponto do controle e clica (WM_MOUSEMOVE, WM_LBUTTONDOWN/UP).</summary>
+    Private Shared Sub Clicar(AControle As Control, AX As Integer, AY As Integer)
+        Mensagem(AControle, &H200, 0, (AY << 16) Or AX)
+        Mensagem(AControle, &H201, 1, (AY << 16) Or AX)
+        Mensagem(AControle, &H202, 0, (AY << 16) Or AX)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clica o item ANome de uma das barras do editor.</summary>
+    Private Sub ClicarItem(ANome As String)
+        Dim LItem = Item(ANome)
+        Clicar(LItem.Owner, LItem.Bounds.X + LItem.Width \ 2, LItem.Bounds.Y + LItem.Height \ 2)
+    End Sub
+
+    ''' <summary>Escolhe o vermelho no ColorDialog do Mono e confirma ou cancela.</summary>
+    ''' <summary>
+    ''' Seleciona de AInicio até antes de AFim. O Mono avisa SelectionChanged de um Select com o
+    ''' tamanho pedido antes (e, com fontes mistas, erra a posição dos caracteres para o mouse):
+    ''' o segundo Select avisa a seleção inteira.
+    ''' </summary>
+    Private Shared Sub Selecionar(ACaixa As RichTextBox, AInicio As Integer, AFim As Integer)
+        ACaixa.Select(AInicio, AFim - AInicio)
+        ACaixa.Select(AInicio, AFim - AInicio)
+    End Sub
+
+    Private Function Item(ANome As String) As ToolStripItem
+        Return FEditor.Controls.OfType(Of ToolStrip)().SelectMany(Function(b) b.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Name = ANome)
+    End Function
+
+    Private Shared Sub EscolherVermelho(ADialogo As Form, AConfirmar As Boolean)
+        Dim LCampos = Controles(ADialogo).ToList()
+        Clicar(LCampos.First(Function(c) c.GetType().Name = "SmallColorControl" AndAlso c.GetType().GetProperty("InternalColor").GetValue(c).Equals(Color.Red)), 10, 10)
+        LCampos.OfType(Of Button)().Single(Function(b) b.Text = If(AConfirmar, "OK", "Cancel")).PerformClick()
+    End Sub
+
+    ''' <summary>Responde o diálogo de arquivo do Mono: digita o caminho e clica Save/Open.</summary>
+    Private Shared Sub ResponderArquivo(ADialogo As Form, AArquivo As String)
+        Dim LCampos = Controles(ADialogo).ToList()
+        Dim LRotulo = LCampos.Single(Function(c) c.Text = "File name:")
+        LCampos.OfType(Of ComboBox)().OrderBy(Function(c) Math.Abs(c.Top - LRotulo.Top)).First().Text = AArquivo
+        LCampos.OfType(Of Button)().Single(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+    End Sub
+
+    Private Shared Sub Responder(ATitulo As String, AAcao As Action(Of Form), AAbrir As Action)
+        AoAbrir(Function(f) f.Text = ATitulo, AAcao)
+        AAbrir()
+        VerificarErro()
+    End Sub
+
+    ''' <summary>A fonte de cada caractere do intervalo: família, tamanho e estilo.</summary>
+    Private Shared Function Fontes(ACaixa As RichTextBox, AInicio As Integer, AFim As Integer) As String()
+        Return Enumerable.Range(AInicio, AFim - AInicio).Select(Function(i)
+                                                                     ACaixa.Select(i, 1)
+                                                                     Return ACaixa.SelectionFont.Name & " " & ACaixa.SelectionFont.Size & " " & ACaixa.SelectionFont.Style.ToString()
+                                                                 End Function).Distinct().ToArray()
+    End Function
+
+    ''' <summary>
+    ''' L37: digita duas palavras, muda face e tamanho da primeira pelos combos, e sobre as duas
+    ''' (fontes mistas) liga negrito, itálico e sublinhado pelos botões; cada uma guarda a sua
+    ''' fonte. Depois alinha pelos botões.
+    ''' </summary>
+    <Fact>
+    Public Sub L37_EditorFormataUmaSelecaoDeFontesMistas()
+        Digitar(FCaixa, "Primeira Segunda.")
+        Dim LFace = "DejaVu Serif"
+        Selecionar(FCaixa, 0, 8)
+        FEditor.cmbFontes.SelectedItem = LFace
+        FEditor.cmbTamanho.SelectedItem = "14"
+        Selecionar(FCaixa, 0, 16)
+        Assert.Equal(-1, FEditor.cmbFontes.SelectedIndex)
+        For Each LBotao In {"btnBold", "btnItalic", "btnUnderline"}
+            ClicarItem(LBotao)
+        Next
+        Dim LEstilo = (FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline).ToString()
+        Assert.Equal({LFace & " 14 " & LEstilo}, Fontes(FCaixa, 0, 8))
+        Assert.Equal({"DejaVu Sans 10 " & LEstilo}, Fontes(FCaixa, 9, 16))
+        ' Numa seleção de uma fonte só, a barra mostra o seu estado, e o negrito se desliga.
+        Selecionar(FCaixa, 9, 16)
+        Assert.True(FEditor.btnBold.Checked AndAlso FEditor.btnItalic.Checked AndAlso FEditor.btnUnderline.Checked)
+        Assert.Equal("DejaVu Sans", FEditor.cmbFontes.SelectedItem)
+        ClicarItem("btnBold")
+        Assert.Equal({"DejaVu Sans 10 " & (FontStyle.Italic Or FontStyle.Underline).ToString()}, Fontes(FCaixa, 9, 16))
+        Assert.Equal({LFace & " 14 " & LEstilo}, Fontes(FCaixa, 0, 8))
+        For Each LBotao In {("btnCenter", HorizontalAlignment.Center), ("btnRight", HorizontalAlignment.Right), ("btnLeft", HorizontalAlignment.Left)}
+            ClicarItem(LBotao.Item1)
+            FCaixa.Select(3, 0)
+            Assert.Equal(LBotao.Item2, FCaixa.SelectionAlignment)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' L37/L38: a cor escolhida no ColorDialog vai para a seleção e o rótulo; cancelado o diálogo,
+    ''' nada muda.
+    ''' </summary>
+    <Theory>
+    <InlineData(False, True)>
+    <InlineData(False, False)>
+    <InlineData(True, True)>
+    <InlineData(True, False)>
+    Public Sub L37_L38_CorDoDialogoSoQuandoConfirmada(AUtils As Boolean, AConfirmar As Boolean)
+        Dim LRotulo As New Label
+        Digitar(FCaixa, "Colorido")
+        FCaixa.Select(0, 4)
+        Responder("Color", Sub(f) EscolherVermelho(f, AConfirmar),
+                  Sub()
+                      If AUtils Then
+                          RTFUtils.TrocarCor(FCaixa, LRotulo)
+                      Else
+                          ClicarItem("lblColor")
+                      End If
+                  End Sub)
+        Dim LEsperada = If(AConfirmar, Color.Red, FCaixa.ForeColor).ToArgb()
+        Assert.Equal(LEsperada, FCaixa.SelectionColor.ToArgb())
+        Assert.Equal(LEsperada, If(AUtils, LRotulo.ForeColor, Item("lblColor").ForeColor).ToArgb())
+    End Sub
+
+    ''' <summary>
+    ''' L37: as macros viram um menu (os subitens, submenus); escolher uma acrescenta o seu texto;
+    ''' a que só agrupa não acrescenta nada. Refeito o menu, nada se repete; sem macros, some.
+    ''' </summary>
+    <Fact>
+    Public Sub L37_MacroEscolhidaAcrescentaOTexto()
+        Digitar(FCaixa, "Prezado ")
+        FEditor.MacroItens = New List(Of RTFEditor.MacroItem) From {New RTFEditor.MacroItem("Cliente", "[NOME]"),
+            New RTFEditor.MacroItem("Datas", "") With {.SubItens = New List(Of RTFEditor.MacroItem) From {New RTFEditor.MacroItem("Hoje", "[HOJE]")}}}
+        FEditor.BuildMacroItens()
+        FEditor.BuildMacroItens()
+        Assert.True(FEditor.btnMacros.Visible)
+        Assert.Equal({"Cliente", "Datas"}, FEditor.btnMacros.DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
+        FEditor.btnMacros.ShowDropDown()
+        FEditor.btnMacros.DropDownItems(0).PerformClick()
+        Dim LDatas = DirectCast(FEditor.btnMacros.DropDownItems(1), ToolStripMenuItem)
+        LDatas.PerformClick()
+        LDatas.DropDownItems(0).PerformClick()
+        Assert.Equal("Prezado [NOME][HOJE]", FCaixa.Text)
+        FEditor.MacroItens.Clear()
+        FEditor.BuildMacroItens()
+        Assert.False(FEditor.btnMacros.Visible)
+    End Sub
+
+    ''' <summary>
+    ''' L37: salva o texto formatado num .rtf, começa um novo (sem salvar), abre o arquivo de volta
+    ''' com a formatação; copia uma palavra e cola no fim.
+    ''' </summary>
+    <Fact>
+    Public Sub L37_SalvaNovoAbreCopiaECola()
+        Dim LArquivo = IO.Path.Combine(IO.Path.GetTempPath(), NomeUnico() & ".rtf")
+        Digitar(FCaixa, "Texto salvo ")
+        Selecionar(FCaixa, 6, 11)
+        ClicarItem("btnBold")
+        Responder("Save As", Sub(f) ResponderArquivo(f, LArquivo), Sub() ClicarItem("btnSave"))
+        Assert.StartsWith("{\rtf", IO.File.ReadAllText(LArquivo))
+        Responder("Salvar Arquivo", Sub(f) Controles(f).OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick(), Sub() ClicarItem("btnNew"))
+        Assert.Equal("", FCaixa.Text)
+        Responder("Open", Sub(f) ResponderArquivo(f, LArquivo), Sub() ClicarItem("btnOpen"))
+        Assert.Equal("Texto salvo ", FCaixa.Text.TrimEnd(ControlChars.Lf))
+        Selecionar(FCaixa, 6, 11)
+        Assert.True(FCaixa.SelectionFont.Bold)
+        ClicarItem("btnCopy")
+        ' O Mono lê o .rtf com uma linha vazia no fim; cola-se no fim do texto.
+        FCaixa.Select(12, 0)
+        ClicarItem("btnPaste")
+        Assert.Equal("Texto salvo salvo", FCaixa.Text.TrimEnd(ControlChars.Lf))
+        IO.File.Delete(LArquivo)
+    End Sub
+
+    ''' <summary>
+    ''' L37: um texto de 60 linhas em 14 pontos, com título centrado e linha final à direita: o
+    ''' preview o divide em páginas, e o que se imprime delas traz cada linha uma vez, em ordem,
+    ''' com o alinhamento de cada parágrafo.
+    ''' </summary>
+    <Fact>
+    Public Sub L37_ImprimeOTextoEmPaginas()
+        Dim LToken = NomeUnico()
+        FCaixa.Text = "Relatório " & LToken & vbLf & String.Join(vbLf, Enumerable.Range(1, 60).Select(Function(n) "Linha " & n.ToString("00") & " do texto")) & vbLf & "Fim"
+        FCaixa.SelectAll()
+        FEditor.cmbTamanho.SelectedItem = "14"
+        FCaixa.Select(0, 0)
+        ClicarItem("btnCenter")
+        FCaixa.Select(FCaixa.TextLength, 0)
+        ClicarItem("btnRight")
+        Dim LPreview = 0
+        Dim LArq = ImprimirPeloPreview(Sub() ClicarItem("btnPrint"), LToken, Sub(i) LPreview = i.Length)
+        Dim LPalavras = PalavrasDoPdf(LArq)
+        Assert.Equal(2, LPreview)
+        Assert.Equal(2, LPalavras.Max(Function(p) p.Pagina))
+        ' Margens de 60 à esquerda e à direita numa folha A4 (827) ou carta (850).
+        Dim LTitulo = LPalavras.First(Function(p) p.Texto.Contains(LToken))
+        Assert.True(LTitulo.Pagina = 1 AndAlso LTitulo.X > 330 AndAlso LTitulo.X < 450, "título em " & LTitulo.X)
+        Dim LFim = LPalavras.First(Function(p) p.Texto = "Fim")
+        Assert.True(LFim.Pagina = 2 AndAlso LFim.X > 650 AndAlso LFim.X < 790, LFim.Texto & " em " & LFim.X)
+        Dim LLinhas = LPalavras.Where(Function(p) Regex.IsMatch(p.Texto, "^\d\d$")).Select(Function(p) CInt(p.Texto)).ToList()
+        Assert.Equal(LLinhas.OrderBy(Function(n) n), LLinhas)
+        Assert.InRange(LLinhas.Distinct().Count(), 56, 60)
+        Assert.Equal(LLinhas.Count, LLinhas.Distinct().Count())
+        IO.File.Delete(LArq)
+    End Sub
+
+    ''' <summary>
+    ''' L38: as chamadas de RTFUtils sobre uma PrintRichTextBox com a barra do host: estilos pelos
+    ''' botões sobre fontes mistas, face e tamanho pelos combos, alinhamentos, estado da barra,
+    ''' salvar, novo, abrir, copiar e colar.
+    ''' </summary>
+    <Fact>
+    Public Sub L38_RTFUtilsSobreUmaPrintRichTextBox()
+        Dim LCaixa As New PrintRichTextBox With {.Dock = DockStyle.Bottom, .Font = New Font("DejaVu Sans", 10)}
+        Dim LNegrito As New ToolStripButton, LItalico As New ToolStripButton, LSublinhado As New ToolStripButton
+        Dim LFontes As New ComboBox, LTamanhos As New ComboBox, LCor As New Label, LBarra As New ToolStrip
+        LFontes.Items.AddRange({"DejaVu Sans", "DejaVu Serif"})
+        LTamanhos.Items.AddRange({"10", "20"})
+        FForm.Controls.Add(LCaixa)
+        Digitar(LCaixa, "Um Dois")
+        LCaixa.Select(0, 2)
+        LFontes.SelectedIndex = 1
+        RTFUtils.TrocarFonte(LCaixa, LFontes)
+        LTamanhos.SelectedIndex = 1
+        RTFUtils.TrocarTamanho(LCaixa, LTamanhos)
+        LCaixa.Select(0, 7)
+        RTFUtils.SelectionChanged(LCaixa, LNegrito, LItalico, LSublinhado, LFontes, LTamanhos, LCor)
+        Assert.Equal(-1, LFontes.SelectedIndex)
+        RTFUtils.Negrito(LCaixa, LNegrito)
+        RTFUtils.Sublinhado(LCaixa, LSublinhado)
+        RTFUtils.Italico(LCaixa, LItalico)
+        RTFUtils.Italico(LCaixa, LItalico)
+        Assert.Equal({"DejaVu Serif 20 Bold, Underline"}, Fontes(LCaixa, 0, 2))
+        Assert.Equal({"DejaVu Sans 10 Bold, Underline"}, Fontes(LCaixa, 3, 7))
+        LCaixa.Select(0, 2)
+        RTFUtils.SelectionChanged(LCaixa, LNegrito, LItalico, LSublinhado, LFontes, LTamanhos, LCor)
+        Assert.Equal({True, False, True, 1, 1}, {LNegrito.Checked, LItalico.Checked, LSublinhado.Checked, LFontes.SelectedIndex, LTamanhos.SelectedIndex})
+        RTFUtils.Centro(LCaixa, LBarra)
+        Assert.Equal(HorizontalAlignment.Center, LCaixa.SelectionAlignment)
+        RTFUtils.Direita(LCaixa, LBarra)
+        Assert.Equal(HorizontalAlignment.Right, LCaixa.SelectionAlignment)
+        RTFUtils.Esquerda(LCaixa)
+        Assert.Equal(HorizontalAlignment.Left, LCaixa.SelectionAlignment)
+        Dim LArquivo = IO.Path.Combine(IO.Path.GetTempPath(), NomeUnico() & ".rtf")
+        Responder("Save As", Sub(f) ResponderArquivo(f, LArquivo), Sub() RTFUtils.Salvar(LCaixa))
+        Responder("Salvar Arquivo", Sub(f) Controles(f).OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick(), Sub() RTFUtils.Novo(LCaixa))
+        Assert.Equal("", LCaixa.Text)
+        Responder("Open", Sub(f) ResponderArquivo(f, LArquivo), Sub() RTFUtils.Abrir(LCaixa))
+        Assert.Equal({"DejaVu Serif 20 Bold, Underline"}, Fontes(LCaixa, 0, 2))
+        LCaixa.Select(3, 4)
+        RTFUtils.Copiar(LCaixa)
+        LCaixa.Select(0, 0)
+        RTFUtils.Colar(LCaixa)
+        Assert.Equal("DoisUm Dois", LCaixa.Text.TrimEnd(ControlChars.Lf))
+        IO.File.Delete(LArquivo)
+    End Sub
+
+End Class
