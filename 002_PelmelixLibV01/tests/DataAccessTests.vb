@@ -129,17 +129,17 @@ Public Class DataAccessTests
     <Fact>
     Public Sub L2_ParametroEConsultaDeConexaoNomeadaSeguemSeuProvedor()
         Dim LConns = DBStoredConnections.Instance().ConnectionSettingsCollection
-        LConns.Add(New ConnectionStringSettings("dat_ora", "Data Source=dat", "System.Data.OracleClient"))
+        LConns.Add(New ConnectionStringSettings("dat_sql", "Data Source=dat", "System.Data.SqlClient"))
         Try
-            Dim LParam = DBDataParameter.newDataParameter("Nome", "Ana", "dat_ora")
-            Dim LParam5 = DBDataParameter.newDataParameter("Nome", "Ana", 10, DbType.String, "dat_ora")
-            Assert.Equal({"OracleParameter :Nome", "OracleParameter :Nome"}, {LParam.GetType().Name & " " & LParam.ParameterName, LParam5.GetType().Name & " " & LParam5.ParameterName})
-            Dim LQuery As New DBQueryBuilder("dat_ora", "tpessoa AS p")
+            Dim LParam = DBDataParameter.newDataParameter("Nome", "Ana", "dat_sql")
+            Dim LParam5 = DBDataParameter.newDataParameter("Nome", "Ana", 10, DbType.String, "dat_sql")
+            Assert.Equal({"SqlParameter @Nome", "SqlParameter @Nome"}, {LParam.GetType().Name & " " & LParam.ParameterName, LParam5.GetType().Name & " " & LParam5.ParameterName})
+            Dim LQuery As New DBQueryBuilder("dat_sql", "tpessoa AS p")
             Dim LFiltro = LQuery.AddFilter("p.NomPessoa", "Ana")
-            Assert.Equal("SELECT * FROM tpessoa p  WHERE (p.NomPessoa  =  :" & LFiltro.ID & ")", LQuery.GetText())
-            Assert.Equal(":" & LFiltro.ID, LQuery.GetParameters()(0).ParameterName)
+            Assert.Equal("SELECT * FROM tpessoa AS p  WHERE (p.NomPessoa  =  @" & LFiltro.ID & ")", LQuery.GetText())
+            Assert.Equal("@" & LFiltro.ID, LQuery.GetParameters()(0).ParameterName)
         Finally
-            LConns.Remove("dat_ora")
+            LConns.Remove("dat_sql")
         End Try
     End Sub
 
