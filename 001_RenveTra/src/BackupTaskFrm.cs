@@ -66,6 +66,7 @@ namespace RenveTra
                 if (result == System.Windows.Forms.DialogResult.No || result == System.Windows.Forms.DialogResult.Cancel)
                 {
                     Application.Exit();
+                    return;
                 }
 
                 ResetForm();
