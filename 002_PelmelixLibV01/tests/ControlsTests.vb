@@ -34,32 +34,6 @@ Public Class ControlsTests
                                   AArgs.Select(Function(a) a.GetType()).ToArray(), Nothing).Invoke(AAlvo, AArgs)
     End Sub
 
-    Private Shared Sub Mensagem(AControle As Control, AMsg As Integer, AWParam As Integer, Optional ALParam As Integer = 0)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AControle,
-            New Object() {Message.Create(AControle.Handle, AMsg, New IntPtr(AWParam), New IntPtr(ALParam))})
-    End Sub
-
-    ''' <summary>Digita como o teclado: KEYDOWN, CHAR e KEYUP por caractere (",-.+" nas teclas Oem).</summary>
-    Private Shared Sub Teclar(AControle As Control, ATexto As String)
-        AControle.Focus()
-        For Each LC As Char In ATexto
-            Dim LVk As Integer = If(Char.IsLetterOrDigit(LC), AscW(Char.ToUpper(LC)), AscW(LC) + &H90)
-            Mensagem(AControle, &H100, LVk)
-            Mensagem(AControle, &H102, AscW(LC))
-            Mensagem(AControle, &H101, LVk)
-        Next
-    End Sub
-
-    Private Shared Sub Tecla(AControle As Control, AKey As Keys)
-        Mensagem(AControle, &H100, AKey)
-        Mensagem(AControle, &H101, AKey)
-    End Sub
-
-    Private Shared Sub Clicar(AControle As Control, AX As Integer, AY As Integer)
-        Mensagem(AControle, &H201, 1, (AY << 16) Or AX)
-        Mensagem(AControle, &H202, 0, (AY << 16) Or AX)
-    End Sub
-
     Private Sub Sair()
         FOutro.Focus()
         Application.DoEvents()

@@ -41,35 +41,6 @@ Public Class DbControlsTests
         Application.DoEvents()
     End Sub
 
-    Private Shared Sub Mensagem(AControle As Control, AMsg As Integer, AWParam As Integer, Optional ALParam As Integer = 0)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AControle,
-            New Object() {Message.Create(AControle.Handle, AMsg, New IntPtr(AWParam), New IntPtr(ALParam))})
-    End Sub
-
-    ''' <summary>Digita como o teclado: KEYDOWN, CHAR e KEYUP por caractere.</summary>
-    Private Shared Sub Teclar(AControle As Control, ATexto As String)
-        AControle.Focus()
-        For Each LC As Char In ATexto
-            Dim LVk As Integer = AscW(Char.ToUpper(LC))
-            Mensagem(AControle, &H100, LVk)
-            Mensagem(AControle, &H102, AscW(LC))
-            Mensagem(AControle, &H101, LVk)
-            Application.DoEvents()
-        Next
-    End Sub
-
-    Private Shared Sub Tecla(AControle As Control, AKey As Keys)
-        Mensagem(AControle, &H100, AKey)
-        Mensagem(AControle, &H101, AKey)
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Sub Clicar(AControle As Control)
-        Mensagem(AControle, &H201, 1, (5 << 16) Or 5)
-        Mensagem(AControle, &H202, 0, (5 << 16) Or 5)
-        Application.DoEvents()
-    End Sub
-
     Private Shared Function Textos(ACombo As ComboBox) As List(Of String)
         Return ACombo.Items.Cast(Of Object).Select(Function(i) ACombo.GetItemText(i)).ToList()
     End Function

@@ -27,25 +27,12 @@ Public Class RTFEditorTests
         FForm.Dispose()
     End Sub
 
-    Private Shared Sub Mensagem(AControle As Control, AMsg As Integer, AWParam As Integer, ALParam As Integer)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AControle,
-            New Object() {Message.Create(AControle.Handle, AMsg, New IntPtr(AWParam), New IntPtr(ALParam))})
-    End Sub
-
     ''' <summary>Digita no controle: um WM_CHAR por caractere.</summary>
     Private Shared Sub Digitar(AControle As Control, ATexto As String)
         AControle.Focus()
         For Each LC In ATexto
             Mensagem(AControle, &H102, AscW(LC), 0)
         Next
-    End Sub
-
-    ''' <summary>O mouse vai ao ponto do controle e clica (WM_MOUSEMOVE, WM_LBUTTONDOWN/UP).</summary>
-    Private Shared Sub Clicar(AControle As Control, AX As Integer, AY As Integer)
-        Mensagem(AControle, &H200, 0, (AY << 16) Or AX)
-        Mensagem(AControle, &H201, 1, (AY << 16) Or AX)
-        Mensagem(AControle, &H202, 0, (AY << 16) Or AX)
-        Application.DoEvents()
     End Sub
 
     ''' <summary>Clica o item ANome de uma das barras do editor.</summary>
