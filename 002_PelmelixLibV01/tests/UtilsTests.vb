@@ -44,6 +44,7 @@ Public Class UtilsTests
                      LFeriados.Select(Function(f) f.DatFeriado.ToString("dd/MM")).ToArray())
         Assert.All(LFeriados, Sub(f) Assert.Equal(2025, f.DatFeriado.Year))
         Assert.Contains(LFeriados, Function(f) f.DesFeriado = "Tiradentes" AndAlso f.DatFeriado = Data("2025-04-21"))
+        Assert.Equal("Confraternização Universal", LFeriados(0).DesFeriado)
         Assert.True(Feriado.VerificaFeriado(Data("2025-09-07").AddHours(15.5)))
         Assert.False(Feriado.VerificaFeriado(Data("2025-09-08")))
         Assert.Same(LFeriados, Feriado.GetFeriadosFixosAno(2025))

@@ -22,7 +22,7 @@ Namespace Helpers
         Public Shared Function GetFeriadosFixosAno(ByVal AAno As Integer) As List(Of Feriado)
             If Not FFeriadosAnos.ContainsKey(AAno) Then
                 FFeriadosAnos(AAno) = New List(Of Feriado) From {
-                    New Feriado With {.DesFeriado = "Confratenização Universal", .DatFeriado = New Date(AAno, 1, 1)},
+                    New Feriado With {.DesFeriado = "Confraternização Universal", .DatFeriado = New Date(AAno, 1, 1)},
                     New Feriado With {.DesFeriado = "Tiradentes", .DatFeriado = New Date(AAno, 4, 21)},
                     New Feriado With {.DesFeriado = "Dia do Trabalho", .DatFeriado = New Date(AAno, 5, 1)},
                     New Feriado With {.DesFeriado = "Independência do Brasil", .DatFeriado = New Date(AAno, 9, 7)},
