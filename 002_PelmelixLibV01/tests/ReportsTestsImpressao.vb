@@ -15,7 +15,9 @@ Friend Module ImpressaoTeste
 
     ''' <summary>Marca o documento de um teste, para achar o seu PDF entre os de outros.</summary>
     Function NomeUnico() As String
-        Return "Lote" & New Random().Next(100000, 999999)
+        ' Só algarismos de 2 a 9, numa palavra própria: o OCR não os confunde com letras nem separa.
+        Dim LSorteio As New Random()
+        Return String.Concat(Enumerable.Range(0, 7).Select(Function(i) LSorteio.Next(2, 10)))
     End Function
 
     Function Executar(AProg As String, AArgs As String) As String
