@@ -47,6 +47,8 @@ namespace RenveTra
                 return;
             }
 
+            ValidateChildren();
+
             if (!IsFormValid())
             {
                 MessageBox.Show("É necessário preencher TODOS os campos", "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Warning);

@@ -175,13 +175,14 @@ namespace RenveTra.Tests
         [Theory]
         [InlineData("dias", "É necessário escolher pelo menos 1 dia na semana para o Backup ocorrer")]
         [InlineData("txtUser", "É necessário preencher TODOS os campos")]
+        [InlineData("senha", "É necessário preencher TODOS os campos")]
         public void RecusaFormularioIncompleto(string AFalta, string AAviso)
         {
             Executar(f =>
             {
-                Campo<TextBox>(f, "txtPassword").Text = "s3nha";
+                if (AFalta != "senha") Campo<TextBox>(f, "txtPassword").Text = "s3nha";
                 if (AFalta == "dias") MarcarDias(f);
-                else
+                else if (AFalta == "txtUser")
                 {
                     TextBox lCampo = Campo<TextBox>(f, AFalta);
                     lCampo.Focus();

@@ -6,7 +6,7 @@ Public Class PathUtils
     Public Shared ReadOnly Property ExecutablePath() As String
         Get
             Dim lAssembly As Assembly
-            lAssembly = Assembly.GetExecutingAssembly()
+            lAssembly = Assembly.GetEntryAssembly()
             Return lAssembly.Location
         End Get
     End Property

@@ -200,6 +200,20 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
+    Public Sub L4_LiveDaoExcluiEGrava()
+        Dim LTag As String = Nothing
+        Dim LIds = NovasPessoas(LTag, "Ana", "Bia")
+        Dim LDao As New DBLiveDao("")
+        LDao.CreateDBCommands("tpessoa")
+        LDao.Fill("SELECT * FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
+        LDao.NextRow()
+        LDao.Delete()
+        LDao.Update(DataRowState.Deleted)
+        Assert.Null(NomeNoBanco(LIds(1)))
+        Assert.Equal(LTag & " Ana", NomeNoBanco(LIds(0)))
+    End Sub
+
+    <Fact>
     Public Sub L5_SequenciaPorNome()
         Dim LNome = "dat_" & Guid.NewGuid().ToString("N")
         Try

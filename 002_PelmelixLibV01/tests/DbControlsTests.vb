@@ -178,6 +178,17 @@ Public Class DbControlsTests
         Assert.True(LPessoa.IsCadastrado())
     End Sub
 
+    <Fact>
+    Public Sub L23_ComboBoxPessoa_BuscaOTextoDigitadoComATeclaFinal()
+        NovasPessoas("Joana", "Jonas", "Júlia")
+        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
+        Mostrar(LPessoa)
+        LPessoa.InitializeComboBox()
+
+        Teclar(LPessoa.ComboBox, FMarca & " Jo")
+        Assert.Equal({FMarca & " Joana", FMarca & " Jonas"}, Textos(LPessoa.ComboBox))
+    End Sub
+
     ''' <summary>Desenha o item AIndex da lista num bitmap do tamanho do item; diz se há tinta nas colunas AXs.</summary>
     Private Shared Function TintaNoItem(ACombo As ComboBox, AIndex As Integer, AXs As IEnumerable(Of Integer)) As Boolean
         Using LBmp As New Bitmap(ACombo.Width, 16), LG = Graphics.FromImage(LBmp)
@@ -236,14 +247,13 @@ Public Class DbControlsTests
     End Sub
 
     ' ---------------------------------------------------------------- L26
-    ''' <summary>A subclasse do programa: diz a coluna chave e busca a linha ao validar a caixa.</summary>
+    ''' <summary>A subclasse do programa: busca a linha pela coluna chave ao validar a caixa.</summary>
     Private Class SelecaoDeCores
         Inherits ComboSelectionEntity
         Private ReadOnly FTabela As String
 
         Public Sub New(ATabela As String)
             FTabela = ATabela
-            FKeyColumn = "NidCor"
             ConfigDataTable({New DataColumn("NidCor", GetType(Integer)), New DataColumn("NomCor", GetType(String))})
         End Sub
 

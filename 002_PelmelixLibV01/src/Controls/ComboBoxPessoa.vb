@@ -217,7 +217,7 @@ Public Class ComboBoxPessoa
             Dim AText As String = ""
             If FAutoWorks Then
                 Dim ACarregar As OnCarregarPessoas = AddressOf CarregaPessoas
-                AText = FComboBox.Text
+                AText = FBeginOfText
                 FLoaded = ACarregar.Invoke(AText)
                 ' Filling the bound list can replace the edit text, so the text saved in KeyPress
                 ' is written back after the reload.

@@ -36,6 +36,7 @@ Public Class ComboSelectionEntity
     End Sub
     Public Overridable Sub GetDataRow(ATable As String, AKeyField As String)
         Dim lDao As New DBDao(String.Empty)
+        FKeyColumn = AKeyField
 
         lDao.Fill(ATable, "*", AKeyField, New Object() {ComboEdit.TextBox.Text})
         ' When nothing matches, ChosenRow keeps its current value.

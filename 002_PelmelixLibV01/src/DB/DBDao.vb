@@ -554,11 +554,10 @@ Namespace DB
 
         Public Sub Delete()
             Dim row As DataRow = CurrentRow
-            ' Rows.Remove takes the row out of the collection instead of marking it Deleted, so a
-            ' later adapter update sends no DELETE for it. The cursor keeps its index and lands on
-            ' the following row. With 5 rows at index 4, the table drops to 4 rows and the cursor
-            ' moves back to 3 with EOF set.
-            DataTable.Rows.Remove(row)
+            ' DataRow.Delete marks the row Deleted, so a later adapter update sends its DELETE; a
+            ' row appended since the last update leaves the table at once. The cursor keeps its
+            ' index, moving back to the last row with EOF set when the table got shorter.
+            row.Delete()
             If IsEmpty Then
                 RowNo = -1
                 FBOF = True
