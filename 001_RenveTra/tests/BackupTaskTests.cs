@@ -77,9 +77,11 @@ namespace RenveTra.Tests
             lUsuario.Start();
             try
             {
-                typeof(BackupTaskFrm).Assembly.EntryPoint.Invoke(null, new object[] { new[] { FBanco, "raiz%1" } });
+                // Executado como programa: o RenveTra.exe passa a ser o assembly de entrada
+                AppDomain.CurrentDomain.ExecuteAssembly(typeof(BackupTaskFrm).Assembly.Location, new[] { FBanco, "raiz%1" });
                 FTerminou = true;
             }
+            catch (TimeoutException) { }
             catch (TargetInvocationException ex) when (ex.InnerException is TimeoutException) { }
             lCaixas.Dispose();
             lUsuario.Dispose();
@@ -125,6 +127,7 @@ namespace RenveTra.Tests
             }, DialogResult.No, f => { });
 
             Assert.True(FTerminou, "o programa não terminou ao responder Não");
+            Assert.Equal(typeof(BackupTaskFrm).Assembly.Location, Pelmelix.Lib.V01.PathUtils.ExecutablePath);
             Assert.Contains("Deseja agendar mais algum Backup?", FMensagens.Single());
             string lDestino = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelmelix Solutions", "Backups");
             foreach (string lDia in new[] { "SEG", "QUA" })

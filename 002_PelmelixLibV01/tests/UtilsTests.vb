@@ -103,9 +103,9 @@ Public Class UtilsTests
         Assert.Equal(AEsperado, Util.GetDbType(AType))
     End Sub
 
-    ' L51: pasta aninhada criada, pasta do executável, diretório de um caminho, nome limpo.
+    ' L51: pasta aninhada criada, diretório de um caminho, nome limpo (o executável: RenveTra.Tests).
     <Fact>
-    Public Sub CriaPastaAninhadaEAchaPastaDoExecutavel()
+    Public Sub CriaPastaAninhada()
         Dim LBase = IO.Path.Combine(IO.Path.GetTempPath(), "i11_pathutils_" & Guid.NewGuid().ToString("N"))
         Try
             Dim LPasta = PathUtils.GetSubFolder(LBase, "Pelmelix Solutions", "Comandos Backup")
@@ -114,8 +114,6 @@ Public Class UtilsTests
         Finally
             IO.Directory.Delete(LBase, True)
         End Try
-        Assert.True(IO.File.Exists(PathUtils.ExecutablePath))
-        Assert.True(IO.File.Exists(IO.Path.Combine(PathUtils.ExecutableDirectory, IO.Path.GetFileName(PathUtils.ExecutablePath))))
     End Sub
 
     <Theory>
