@@ -90,6 +90,21 @@ Public Class ControlsTests
         Assert.False(LCal.ReadOnly)
     End Sub
 
+    <Fact>
+    Public Sub CalendarTextBoxTravadoEDateTextBoxSoLeituraNaoAceitamDigitos()
+        Dim LCal As New CalendarTextBox With {.LockOnKeyPress = True}
+        Dim LData As New DateTextBox With {.Top = 40, .ReadOnly = True}
+        Mostrar(LCal, LData)
+        LCal.BindingData = New Date(2024, 3, 15)
+
+        Tecla(LCal.MaskedBox, Keys.F2)
+        LCal.MaskedBox.SelectAll()
+        Teclar(LCal.MaskedBox, "01012000")
+        Assert.Equal(New Date(2024, 3, 15), LCal.BindingData)
+        Teclar(LData.MaskedBox, "01012000")
+        Assert.Equal("", LData.MaskedBox.Text.Trim(" "c, "/"c))
+    End Sub
+
     ' ---------------------------------------------------------------- L15
     <Fact>
     Public Sub DecimalTextBox_FiltraTeclasCasasSinalEFormataAoSair()

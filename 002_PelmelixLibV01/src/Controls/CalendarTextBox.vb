@@ -126,6 +126,8 @@ Public Class CalendarTextBox
                 [ReadOnly] = Not [ReadOnly]
             End If
         End If
+        ' Mono's MaskedTextBox takes typed digits even when ReadOnly: they are stopped here.
+        If [ReadOnly] AndAlso (Char.IsDigit(ChrW(e.KeyCode)) OrElse (e.KeyCode >= Keys.NumPad0 AndAlso e.KeyCode <= Keys.NumPad9)) Then e.SuppressKeyPress = True
         RaiseEvent OnDateKeyDown(sender, e)
     End Sub
 

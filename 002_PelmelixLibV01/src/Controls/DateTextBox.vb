@@ -146,6 +146,8 @@ Public Class DateTextBox
     End Sub
 
     Private Sub MaskedBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MaskedBox.KeyDown
+        ' Mono's MaskedTextBox takes typed digits even when ReadOnly: they are stopped here.
+        If [ReadOnly] AndAlso (Char.IsDigit(ChrW(e.KeyCode)) OrElse (e.KeyCode >= Keys.NumPad0 AndAlso e.KeyCode <= Keys.NumPad9)) Then e.SuppressKeyPress = True
         RaiseEvent OnDateKeyDown(sender, e)
     End Sub
 
