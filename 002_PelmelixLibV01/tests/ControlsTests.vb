@@ -194,6 +194,21 @@ Public Class ControlsTests
         Assert.Equal(AEsperado, LHora.Text.Trim(" "c, ":"c))
     End Sub
 
+    <Fact>
+    Public Sub HourTextBox_DigitarAposCliqueOuTabSubstituiAHora()
+        Dim LHora As New HourTextBox
+        Mostrar(LHora)
+
+        Clicar(LHora)
+        Teclar(LHora, "0930")
+        Assert.Equal("09:30", LHora.Text)
+        Sair()
+        FForm.SelectNextControl(FOutro, True, True, True, True)
+        Application.DoEvents()
+        Teclar(LHora, "1015")
+        Assert.Equal("10:15", LHora.Text)
+    End Sub
+
     ' ---------------------------------------------------------------- L18
     <Theory>
     <InlineData(True)>

@@ -12,9 +12,13 @@ Friend Module EntradaTeste
             New Object() {Message.Create(AControle.Handle, AMsg, New IntPtr(AWParam), New IntPtr(ALParam))})
     End Sub
 
-    ''' <summary>Digita como o teclado: KEYDOWN, CHAR e KEYUP por caractere (",-.+" nas teclas Oem).</summary>
+    ''' <summary>
+    ''' Digita como o teclado, depois do que a entrada no controle deixou na fila: KEYDOWN, CHAR e
+    ''' KEYUP por caractere (",-.+" nas teclas Oem).
+    ''' </summary>
     Sub Teclar(AControle As Control, ATexto As String)
         AControle.Focus()
+        Application.DoEvents()
         For Each LC As Char In ATexto
             Dim LVk As Integer = If(Char.IsLetterOrDigit(LC), AscW(Char.ToUpper(LC)), AscW(LC) + &H90)
             Mensagem(AControle, &H100, LVk)

@@ -12,8 +12,9 @@ Public Class HourTextBox
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
-        ' Shift+Home selects from the caret back to the start, so typing replaces the old value.
-        SendKeys.Send("+{HOME}")
+        ' Selects the whole text once the click or key that brought the focus is done, so typing
+        ' replaces the old value.
+        BeginInvoke(New MethodInvoker(AddressOf SelectAll))
     End Sub
 
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
