@@ -104,4 +104,13 @@ Public Class MasterDetailTests
         Assert.Equal("MD", LPaginas(2))
     End Sub
 
+    <Fact>
+    Public Sub L32_ImprimeDoPreview()
+        Dim LToken = NomeUnico()
+        Pedido(1, "Ana Souza", "Caneta " & LToken)
+        Dim LArq = ImprimirPeloPreview(Sub() Relatorio().ShowPriviewDialog(), LToken)
+        Assert.Matches("Ana Souza\s+Caneta " & LToken & " 1", TextoDoPdf(LArq)(0))
+        IO.File.Delete(LArq)
+    End Sub
+
 End Class

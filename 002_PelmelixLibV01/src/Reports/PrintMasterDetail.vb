@@ -28,7 +28,7 @@ Public Class PrintMasterDetail
 	Private FSelectedRowsDetail() As DataRow
 	Private FPrintControls As PrintControls
 	Private FPrintDocument As New PrintDocument
-	Private FPrintPreviewDialog As New PrintPreviewDialog
+	Private FPrintPreviewDialog As New Pelmelix.Lib.V01.Controls.PrintPreviewDialogPlus
 	Private FImage As Image = Nothing
 	Private FReportIdentif As String = ""
 	Private FTitle As String
