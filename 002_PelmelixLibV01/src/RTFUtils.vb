@@ -2,6 +2,9 @@ Imports Pelmelix.Lib.V01.Controls
 
 Public Class RTFUtils
 
+    ' Set while SelectionChanged shows the selection's font on the host's toolbar.
+    Private Shared FAtualizando As Boolean
+
     Public Shared Sub Novo(ARichTextBox As PrintRichTextBox)
         ' The save prompt appears only when there is text. With either answer the box is cleared
         ' afterwards.
@@ -84,13 +87,13 @@ Public Class RTFUtils
 
     Public Shared Sub TrocarFonte(ARichTextBox As PrintRichTextBox, ACmbFonts As ComboBox)
         ' SelectedIndex is -1 when nothing is chosen; SelectedItem would then be Nothing.
-        If ACmbFonts.SelectedIndex <> -1 Then
+        If ACmbFonts.SelectedIndex <> -1 AndAlso Not FAtualizando Then
             ARichTextBox.SetSelectionFont(ACmbFonts.SelectedItem.ToString())
         End If
     End Sub
 
     Public Shared Sub TrocarTamanho(ARichTextBox As PrintRichTextBox, ACmbTamanho As ComboBox)
-        If ACmbTamanho.SelectedIndex <> -1 Then
+        If ACmbTamanho.SelectedIndex <> -1 AndAlso Not FAtualizando Then
             ' CInt needs items that convert to an integer; any other item throws
             ' InvalidCastException.
             ARichTextBox.SetSelectionSize(CInt(ACmbTamanho.SelectedItem))
@@ -107,17 +110,22 @@ Public Class RTFUtils
 
     Public Shared Sub SelectionChanged(ARichTextBox As PrintRichTextBox, ABtnBold As ToolStripButton, ABtnItalic As ToolStripButton, ABtnUnderline As ToolStripButton, ACmbFontes As ComboBox, ACmbTamanho As ComboBox, ALblColor As Label)
         ' SelectionFont is Nothing when the selection spans more than one font, so the controls
-        ' are reset.
-        If ARichTextBox.SelectionFont IsNot Nothing Then
-            ABtnBold.Checked = ARichTextBox.SelectionFont.Bold
-            ABtnItalic.Checked = ARichTextBox.SelectionFont.Italic
-            ABtnUnderline.Checked = ARichTextBox.SelectionFont.Underline
+        ' are reset. It is read once: under Mono a second read may give Nothing.
+        Dim LFonte = ARichTextBox.SelectionFont
+        ' The combos only show the font here: FAtualizando keeps TrocarFonte and TrocarTamanho,
+        ' called from their SelectedIndexChanged, from applying it back to the selection (under
+        ' Mono, inside its caret move, that threw).
+        FAtualizando = True
+        If LFonte IsNot Nothing Then
+            ABtnBold.Checked = LFonte.Bold
+            ABtnItalic.Checked = LFonte.Italic
+            ABtnUnderline.Checked = LFonte.Underline
             ' FindString returns -1 when no item starts with the name, which leaves the combo with
             ' no selection.
-            ACmbFontes.SelectedIndex = ACmbFontes.FindString(ARichTextBox.SelectionFont.FontFamily.Name)
+            ACmbFontes.SelectedIndex = ACmbFontes.FindString(LFonte.FontFamily.Name)
             ' Convert.ToInt32 rounds half to even, so a size of 10.5 looks for "10" and 11.5 looks
             ' for "12".
-            ACmbTamanho.SelectedIndex = ACmbTamanho.FindString(Convert.ToInt32(ARichTextBox.SelectionFont.Size).ToString())
+            ACmbTamanho.SelectedIndex = ACmbTamanho.FindString(Convert.ToInt32(LFonte.Size).ToString())
             ALblColor.ForeColor = ARichTextBox.SelectionColor
         Else
             ABtnBold.Checked = False
@@ -127,6 +135,7 @@ Public Class RTFUtils
             ACmbTamanho.SelectedIndex = -1
             ALblColor.ForeColor = Color.Black
         End If
+        FAtualizando = False
     End Sub
 
 End Class

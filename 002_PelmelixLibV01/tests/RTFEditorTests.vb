@@ -118,6 +118,56 @@ Public Class RTFEditorTests
         Next
     End Sub
 
+    ''' <summary>Arrasta o mouse, botão esquerdo apertado, do caractere ADe ao AAte.</summary>
+    Private Shared Sub Arrastar(ACaixa As RichTextBox, ADe As Integer, AAte As Integer)
+        Dim LDe = ACaixa.GetPositionFromCharIndex(ADe), LAte = ACaixa.GetPositionFromCharIndex(AAte)
+        Mensagem(ACaixa, &H201, 1, ((LDe.Y + 3) << 16) Or LDe.X)
+        Mensagem(ACaixa, &H200, 1, ((LAte.Y + 3) << 16) Or LAte.X)
+        Mensagem(ACaixa, &H202, 0, ((LAte.Y + 3) << 16) Or LAte.X)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' L37/L38: digita duas linhas, escolhe face e tamanho nos combos para a primeira palavra,
+    ''' anda com as setas e seleciona com o mouse: nenhuma exceção (a barra, ao mostrar a fonte,
+    ''' não a aplica de volta), e cada trecho guarda a fonte escolhida.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub L37_L38_EditarEAndarComAsSetasSemExcecao(AUtils As Boolean)
+        Dim LCaixa = FCaixa, LFontes = FEditor.cmbFontes.ComboBox, LTamanhos = FEditor.cmbTamanho.ComboBox
+        If AUtils Then
+            Dim LBox As New PrintRichTextBox With {.Dock = DockStyle.Bottom, .Font = New Font("DejaVu Sans", 10)}
+            Dim LF As New ComboBox, LT As New ComboBox
+            LF.Items.AddRange({"DejaVu Sans", "DejaVu Serif"})
+            LT.Items.AddRange({"10", "14"})
+            AddHandler LBox.SelectionChanged, Sub() RTFUtils.SelectionChanged(LBox, New ToolStripButton, New ToolStripButton, New ToolStripButton, LF, LT, New Label)
+            AddHandler LF.SelectedIndexChanged, Sub() RTFUtils.TrocarFonte(LBox, LF)
+            AddHandler LT.SelectedIndexChanged, Sub() RTFUtils.TrocarTamanho(LBox, LT)
+            FForm.Controls.Add(LBox)
+            LCaixa = LBox : LFontes = LF : LTamanhos = LT
+        End If
+        Dim LErros As New List(Of Exception)
+        Dim LTratar As Threading.ThreadExceptionEventHandler = Sub(s, e) LErros.Add(e.Exception)
+        AddHandler Application.ThreadException, LTratar
+        Try
+            Digitar(LCaixa, "Linha um" & vbCr & "Linha dois")
+            Arrastar(LCaixa, 0, 5)
+            LFontes.SelectedItem = "DejaVu Serif"
+            LTamanhos.SelectedItem = "14"
+            For Each LTecla In {Keys.Right, Keys.Right, Keys.Left, Keys.Left, Keys.Down, Keys.Up}
+                Tecla(LCaixa, LTecla)
+            Next
+            Arrastar(LCaixa, 3, 12)
+        Finally
+            RemoveHandler Application.ThreadException, LTratar
+        End Try
+        Assert.Empty(LErros)
+        Assert.Equal({"DejaVu Serif 14 Regular"}, Fontes(LCaixa, 0, 5))
+        Assert.Equal({"DejaVu Sans 10 Regular"}, Fontes(LCaixa, 5, LCaixa.TextLength))
+    End Sub
+
     ''' <summary>
     ''' L37/L38: a cor escolhida no ColorDialog vai para a seleção e o rótulo; cancelado o diálogo,
     ''' nada muda.
@@ -224,6 +274,28 @@ Public Class RTFEditorTests
         Assert.InRange(LLinhas.Distinct().Count(), 56, 60)
         Assert.Equal(LLinhas.Count, LLinhas.Distinct().Count())
         IO.File.Delete(LArq)
+    End Sub
+
+    ''' <summary>
+    ''' L37: a palavra sublinhada pelo botão sai sublinhada na página do preview, que a impressão
+    ''' repete: a última linha de tinta sob ela é um traço contínuo.
+    ''' </summary>
+    <Fact>
+    Public Sub L37_ImprimeOSublinhado()
+        Digitar(FCaixa, "Sublinhado")
+        Selecionar(FCaixa, 0, 10)
+        ClicarItem("btnUnderline")
+        Dim LPagina As Bitmap = Nothing
+        AoAbrir(Function(f) TypeOf f Is PrintPreviewDialogPlus, Sub(f)
+                                                                     LPagina = New Bitmap(ImagensDoPreview(f)(0))
+                                                                     f.Close()
+                                                                 End Sub)
+        ClicarItem("btnPrint")
+        VerificarErro()
+        ' As colunas com tinta de cada linha de pixels, no topo da página, que tenha alguma.
+        Dim LTinta = Enumerable.Range(0, 300).Select(Function(y) Enumerable.Range(0, LPagina.Width).Where(Function(x) LPagina.GetPixel(x, y).GetBrightness() < 0.8).ToList()).Where(Function(l) l.Count > 0).ToList()
+        Dim LLargura = LTinta.Max(Function(l) l.Max()) - LTinta.Min(Function(l) l.Min())
+        Assert.InRange(LTinta.Last().Count, LLargura * 9 \ 10, LLargura + 1)
     End Sub
 
     ''' <summary>

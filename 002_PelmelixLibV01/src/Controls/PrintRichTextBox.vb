@@ -131,14 +131,19 @@ Public Class PrintRichTextBox
                 Dim LLargura = Largura(e.Graphics, LPos, LFimTexto)
                 If FAlinhamentos(LPos) = HorizontalAlignment.Center Then LX += (LArea.Width - LLargura) / 2
                 If FAlinhamentos(LPos) = HorizontalAlignment.Right Then LX += LArea.Width - LLargura
+                ' libgdiplus (Mono) draws the underline as a shape, at small sizes thinner than a pixel
+                ' of the preview's page image, and leaves it out at most y unless anti-aliased. Text in
+                ' .NET does not heed SmoothingMode.
+                Dim LSuavizacao = e.Graphics.SmoothingMode
+                e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 For Each LTrecho In Trechos(LPos, LFimTexto)
                     Dim LTexto = FTexto.Substring(LTrecho.Key, LTrecho.Value - LTrecho.Key)
                     Using LPincel As New SolidBrush(FCores(LTrecho.Key))
-                        ' Drawn at a whole y: at some fractions libgdiplus (Mono) leaves the underline out.
-                        e.Graphics.DrawString(LTexto, FFontes(LTrecho.Key), LPincel, LX, CSng(Math.Round(LY + LAcima - Acima(FFontes(LTrecho.Key), e.Graphics))), FFormato)
+                        e.Graphics.DrawString(LTexto, FFontes(LTrecho.Key), LPincel, LX, LY + LAcima - Acima(FFontes(LTrecho.Key), e.Graphics), FFormato)
                     End Using
                     LX += e.Graphics.MeasureString(LTexto, FFontes(LTrecho.Key), PointF.Empty, FFormato).Width
                 Next
+                e.Graphics.SmoothingMode = LSuavizacao
             End If
             LY += LAltura
             LPos = LFimLinha

@@ -58,6 +58,8 @@ Public Class RTFEditor
 
 #Region "Property"
     Private FFirstCharOnPage As Integer
+    ' Set while SelectionChanged shows the selection's font on the toolbar.
+    Private FAtualizando As Boolean
     Private FTitle As String = ""
     Private FMacroItens As List(Of MacroItem)
     ''' <summary>
@@ -251,13 +253,13 @@ Public Class RTFEditor
 
     Private Sub cmbFontes_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbFontes.SelectedIndexChanged
         ' Guards against -1, which SelectionChanged sets when the selection has no single font.
-        If cmbFontes.SelectedIndex <> -1 Then
+        If cmbFontes.SelectedIndex <> -1 AndAlso Not FAtualizando Then
             RichTextBox.SetSelectionFont(cmbFontes.SelectedItem.ToString)
         End If
     End Sub
 
     Private Sub cmbTamanho_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTamanho.SelectedIndexChanged
-        If cmbTamanho.SelectedIndex <> -1 Then
+        If cmbTamanho.SelectedIndex <> -1 AndAlso Not FAtualizando Then
             ' Items are numeric strings from 8 to 72, so CInt gives whole point sizes.
             RichTextBox.SetSelectionSize(CInt(cmbTamanho.SelectedItem))
         End If
@@ -272,18 +274,20 @@ Public Class RTFEditor
 
     Private Sub RichTextBox_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RichTextBox.SelectionChanged
         ' SelectionFont is Nothing when the selection mixes fonts, and the toolbar then shows a
-        ' neutral state.
-        If (Not (RichTextBox.SelectionFont Is Nothing)) Then
-            Me.btnBold.Checked = RichTextBox.SelectionFont.Bold
-            Me.btnItalic.Checked = RichTextBox.SelectionFont.Italic
-            Me.btnUnderline.Checked = RichTextBox.SelectionFont.Underline
-            ' FindString returns -1 when the family is not listed, which clears the combo. Setting
-            ' SelectedIndex also raises SelectedIndexChanged, which applies that font to the
-            ' selection again.
-            cmbFontes.SelectedIndex = Me.cmbFontes.FindString(RichTextBox.SelectionFont.FontFamily.Name)
+        ' neutral state. It is read once: under Mono a second read may give Nothing.
+        Dim LFonte = RichTextBox.SelectionFont
+        ' The combos only show the font here: FAtualizando keeps their SelectedIndexChanged from
+        ' applying it back to the selection (under Mono, inside its caret move, that threw).
+        FAtualizando = True
+        If (Not (LFonte Is Nothing)) Then
+            Me.btnBold.Checked = LFonte.Bold
+            Me.btnItalic.Checked = LFonte.Italic
+            Me.btnUnderline.Checked = LFonte.Underline
+            ' FindString returns -1 when the family is not listed, which clears the combo.
+            cmbFontes.SelectedIndex = Me.cmbFontes.FindString(LFonte.FontFamily.Name)
             ' The size is rounded to whole points before the lookup. For example, 10.5 becomes 10
             ' and 11.5 becomes 12. A size missing from the list, such as 13, gives -1.
-            cmbTamanho.SelectedIndex = cmbTamanho.FindString(Convert.ToInt32(RichTextBox.SelectionFont.Size).ToString)
+            cmbTamanho.SelectedIndex = cmbTamanho.FindString(Convert.ToInt32(LFonte.Size).ToString)
             lblColor.ForeColor = RichTextBox.SelectionColor
             btnMarcadores.Checked = RichTextBox.SelectionBullet
         Else
@@ -294,6 +298,7 @@ Public Class RTFEditor
             cmbTamanho.SelectedIndex = -1
             lblColor.ForeColor = Color.Black
         End If
+        FAtualizando = False
 
     End Sub
     ''' <summary>
