@@ -487,6 +487,38 @@ Public Class ControlsTests
         Assert.True(LEstado.QtdProcessados < 1000)
     End Sub
 
+    <Fact>
+    Public Sub BackgroundTaskRunner_CancelarNoProgressoModalRetorna()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim LEstado As New BackgroundTaskState With {.QtdTotal = 1000}
+        Dim LRunner As New BackgroundTaskRunner("Longa", LEstado, Trabalho(New List(Of Integer), 1000))
+        Dim LClicado As Boolean = False, LLimite = Date.Now.AddSeconds(20)
+        Using LTimer As New System.Windows.Forms.Timer With {.Interval = 100}
+            ' Clica "Cancelar", responde "Sim"; se ShowCurrentProgress não voltar, a exceção o tira do laço.
+            AddHandler LTimer.Tick,
+                Sub()
+                    Dim LDialogo = Application.OpenForms.OfType(Of ProgressBarDialog)().SingleOrDefault()
+                    Dim LCaixa = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                    If Date.Now > LLimite Then
+                        LTimer.Stop()
+                        Throw New TimeoutException("ShowCurrentProgress não voltou")
+                    ElseIf LCaixa IsNot Nothing Then
+                        LCaixa.DialogResult = DialogResult.Yes
+                    ElseIf Not LClicado AndAlso LDialogo IsNot Nothing AndAlso LEstado.QtdProcessados >= 2 Then
+                        LClicado = True
+                        LDialogo.BeginInvoke(New Action(Sub() Clicar(LDialogo.btnCancel)))
+                    End If
+                End Sub
+            LTimer.Start()
+            LRunner.StartTask()
+            LRunner.ShowCurrentProgress(True)
+        End Using
+
+        Assert.False(LRunner.IsRunning)
+        Assert.True(LEstado.Interromper)
+        Assert.True(LEstado.QtdProcessados < 1000)
+    End Sub
+
     ' ---------------------------------------------------------------- L30
     <Fact>
     Public Sub ProgressBarPlusWaitPanelEMenuItemPrivilegio()

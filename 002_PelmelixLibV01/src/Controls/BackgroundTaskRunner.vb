@@ -156,6 +156,7 @@ Namespace Controls
                 FBackgroundTaskDialog.Minimizable = False
                 ' Blocks until the dialog is closed, normally by RunWorkerCompleted.
                 FBackgroundTaskDialog.ShowDialog()
+                FBackgroundTaskDialog.Dispose()
             Else
                 FBackgroundTaskDialog.Minimizable = True
                 FBackgroundTaskDialog.MdiParent = AMdiParent
@@ -219,7 +220,9 @@ Namespace Controls
 
             ' Libera memória utilizada
             FBackgroundTaskDialog.Close()
-            FBackgroundTaskDialog.Dispose()
+            ' Um diálogo modal só é fechado aqui (liberado dentro do seu ShowDialog, no Mono este não
+            ' volta); ShowCurrentProgress o libera depois.
+            If Not FBackgroundTaskDialog.Modal Then FBackgroundTaskDialog.Dispose()
             FBackgroundWorker.Dispose()
 
         End Sub
