@@ -82,7 +82,6 @@ namespace RenveTra.Tests
                 FTerminou = true;
             }
             catch (TimeoutException) { }
-            catch (TargetInvocationException ex) when (ex.InnerException is TimeoutException) { }
             lCaixas.Dispose();
             lUsuario.Dispose();
         }
