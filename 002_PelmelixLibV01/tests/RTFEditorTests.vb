@@ -129,8 +129,9 @@ Public Class RTFEditorTests
 
     ''' <summary>
     ''' L37/L38: digita duas linhas, escolhe face e tamanho nos combos para a primeira palavra,
-    ''' anda com as setas e seleciona com o mouse: nenhuma exceção (a barra, ao mostrar a fonte,
-    ''' não a aplica de volta), e cada trecho guarda a fonte escolhida.
+    ''' anda com as setas, seleciona com o mouse, vai ao fim da linha e digita uma nova: nenhuma
+    ''' exceção (a barra, ao mostrar a fonte, não a aplica de volta), e cada trecho guarda a fonte
+    ''' escolhida.
     ''' </summary>
     <Theory>
     <InlineData(False)>
@@ -160,10 +161,13 @@ Public Class RTFEditorTests
                 Tecla(LCaixa, LTecla)
             Next
             Arrastar(LCaixa, 3, 12)
+            Tecla(LCaixa, Keys.End)
+            Digitar(LCaixa, vbCr & "fim")
         Finally
             RemoveHandler Application.ThreadException, LTratar
         End Try
         Assert.Empty(LErros)
+        Assert.EndsWith("dois" & vbLf & "fim", LCaixa.Text)
         Assert.Equal({"DejaVu Serif 14 Regular"}, Fontes(LCaixa, 0, 5))
         Assert.Equal({"DejaVu Sans 10 Regular"}, Fontes(LCaixa, 5, LCaixa.TextLength))
     End Sub

@@ -40,7 +40,17 @@ Public Class PrintRichTextBox
     End Sub
 
     Protected Overrides Sub OnSelectionChanged(e As EventArgs)
-        If Not FPercorrendo Then MyBase.OnSelectionChanged(e)
+        If FPercorrendo Then Return
+        ' Mono's SelectionFont uses the length last set from code, which keys and mouse keep.
+        If SelectionLength = 0 Then
+            FPercorrendo = True
+            Try
+                SelectionLength = 0
+            Finally
+                FPercorrendo = False
+            End Try
+        End If
+        MyBase.OnSelectionChanged(e)
     End Sub
 
     ''' <summary>
