@@ -23,12 +23,6 @@ Public Class ControlsTests
         FForm.Dispose()
     End Sub
 
-    Private Sub Mostrar(ParamArray AControles() As Control)
-        FForm.Controls.AddRange(AControles)
-        FForm.Show()
-        Application.DoEvents()
-    End Sub
-
     Private Shared Sub Protegido(AAlvo As Object, ANome As String, ParamArray AArgs() As Object)
         AAlvo.GetType().GetMethod(ANome, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing,
                                   AArgs.Select(Function(a) a.GetType()).ToArray(), Nothing).Invoke(AAlvo, AArgs)
@@ -44,7 +38,7 @@ Public Class ControlsTests
     Public Sub DateTextBox_OitoDigitosDaoBindingDataEEvento()
         Dim LData As New DateTextBox, LEventos As Integer = 0
         AddHandler LData.OnBindingDataChanged, Sub() LEventos += 1
-        Mostrar(LData)
+        Mostrar(FForm, LData)
 
         Teclar(LData.MaskedBox, "25122023")
         Assert.Equal(New Date(2023, 12, 25), LData.BindingData)
@@ -63,7 +57,7 @@ Public Class ControlsTests
     Public Sub CalendarTextBox_CalendarioDataInvalidaEF2()
         Dim LCal As New CalendarTextBox With {.LockOnKeyPress = True}, LEventos As Integer = 0
         AddHandler LCal.OnBindingDataChanged, Sub() LEventos += 1
-        Mostrar(LCal)
+        Mostrar(FForm, LCal)
 
         Dim LPicker = LCal.Controls.OfType(Of DateTimePicker)().Single()
         LPicker.Value = New Date(2024, 3, 15)
@@ -94,7 +88,7 @@ Public Class ControlsTests
     Public Sub CalendarTextBoxTravadoEDateTextBoxSoLeituraNaoAceitamDigitos()
         Dim LCal As New CalendarTextBox With {.LockOnKeyPress = True}
         Dim LData As New DateTextBox With {.Top = 40, .ReadOnly = True}
-        Mostrar(LCal, LData)
+        Mostrar(FForm, LCal, LData)
         LCal.BindingData = New Date(2024, 3, 15)
 
         Tecla(LCal.MaskedBox, Keys.F2)
@@ -114,7 +108,7 @@ Public Class ControlsTests
         LFonte.Columns.Add("Valor", GetType(Decimal))
         LFonte.Rows.Add(98765.432D)
         LDec.DataBindings.Add("BindingDecimal", LFonte, "Valor")
-        Mostrar(LDec)
+        Mostrar(FForm, LDec)
         Assert.Equal("98.765,43", LDec.Text)
 
         LDec.TextBox.SelectAll()
@@ -129,7 +123,7 @@ Public Class ControlsTests
     <Fact>
     Public Sub ControlEnabledDecimalBox_PontoViraVirgulaEFormataAoSair()
         Dim LDec As New ControlEnabledDecimalBox
-        Mostrar(LDec)
+        Mostrar(FForm, LDec)
 
         Teclar(LDec.TextBox, "12x.5.91-")
         Assert.Equal("-12,59", LDec.Text)
@@ -150,7 +144,7 @@ Public Class ControlsTests
     <InlineData("1234a5", Document.Nulo, "12345", True)>
     Public Sub DocTextBox_MascaraPeloNumeroDeDigitos(ADigitado As String, ATipo As Document, AMostrado As String, AErro As Boolean)
         Dim LDoc As New DocTextBox
-        Mostrar(LDoc)
+        Mostrar(FForm, LDoc)
 
         Teclar(LDoc.MaskedBox, ADigitado)
         Sair()
@@ -170,7 +164,7 @@ Public Class ControlsTests
     <Fact>
     Public Sub DocTextBox_CopiaSoOsDigitos()
         Dim LDoc As New DocTextBox
-        Mostrar(LDoc)
+        Mostrar(FForm, LDoc)
         LDoc.Text = "12345678000195"
         Assert.Equal(Document.CNPJ, LDoc.DocType)
 
@@ -187,7 +181,7 @@ Public Class ControlsTests
     <InlineData("0760", "")>
     Public Sub HourTextBox_CompletaAoSair(ADigitado As String, AEsperado As String)
         Dim LHora As New HourTextBox
-        Mostrar(LHora)
+        Mostrar(FForm, LHora)
 
         Teclar(LHora, ADigitado)
         Sair()
@@ -197,7 +191,7 @@ Public Class ControlsTests
     <Fact>
     Public Sub HourTextBox_DigitarAposCliqueOuTabSubstituiAHora()
         Dim LHora As New HourTextBox
-        Mostrar(LHora)
+        Mostrar(FForm, LHora)
 
         Clicar(LHora)
         Teclar(LHora, "0930")
@@ -215,7 +209,7 @@ Public Class ControlsTests
     <InlineData(False)>
     Public Sub EnabledTextBox_F2AlternaReadOnly(AFlag As Boolean)
         Dim LTexto As New EnabledTextBox With {.FlagReadOnly = AFlag}
-        Mostrar(LTexto)
+        Mostrar(FForm, LTexto)
 
         Tecla(LTexto, Keys.F2)
         Assert.Equal(AFlag, LTexto.ReadOnly)
@@ -230,7 +224,7 @@ Public Class ControlsTests
         AddHandler LCombo.OnButtonClick, Sub(s) LCliques.Add(s)
         AddHandler LCombo.OnBindingFieldChanging, Sub(s, e) LMudancas.Add(e.OldValue)
         AddHandler LCombo.OnBindingFieldChange, Sub(s) LMudancas.Add(LCombo.BindingField)
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
 
         LCombo.BindingField = 42
         LCombo.Button.PerformClick()
@@ -250,7 +244,7 @@ Public Class ControlsTests
         Dim LCliques As New List(Of Object), LTextos As Integer = 0
         AddHandler LTb.OnButtonClick, Sub(s) LCliques.Add(s)
         AddHandler LTb.OnTextBoxTextChanged, Sub(s) LTextos += 1
-        Mostrar(LTb)
+        Mostrar(FForm, LTb)
 
         Teclar(LTb.Controls.OfType(Of MaskedTextBox)().Single(), "ab")
         Assert.Equal("ab", LTb.Text)
@@ -296,7 +290,7 @@ Public Class ControlsTests
         Dim LCombo As New ComboBoxImage With {.ComparacaoMember = "Id", .DisplayMember = "Nome", .ValueMember = "Id",
             .DefaultImage = Quadrado(Color.Blue), .DBNullImage = Quadrado(Color.Lime), .DBNulltext = "nulo"}
         LCombo.Add(New ImageValue(Quadrado(Color.Red), 1))
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
         LCombo.DataSource = LTabela
 
         Assert.Equal(Tuple.Create(Color.FromArgb(255, 0, 0), True), DesenharItem(LCombo, 0))
@@ -305,7 +299,7 @@ Public Class ControlsTests
 
         ' Sem ImageValues cada valor leva a imagem padrão e o texto; sem DBNullImage o nulo também
         Dim LSemLista As New ComboBoxImage With {.ComparacaoMember = "Id", .DisplayMember = "Nome", .DefaultImage = Quadrado(Color.Blue)}
-        Mostrar(LSemLista)
+        Mostrar(FForm, LSemLista)
         LSemLista.DataSource = LTabela
         Assert.Equal(Tuple.Create(Color.FromArgb(0, 0, 255), True), DesenharItem(LSemLista, 0))
         Assert.Equal(Tuple.Create(Color.FromArgb(0, 0, 255), True), DesenharItem(LSemLista, 2))
@@ -320,7 +314,7 @@ Public Class ControlsTests
         LCombo.AddItem("Um", 1)
         LCombo.AddItem("Dois", 2)
         LCombo.AddItem("Três", 3)
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
 
         LCombo.SelectedItemValue = 2
         Assert.Equal("Dois", LCombo.SelectedItemText)
@@ -347,7 +341,7 @@ Public Class ControlsTests
     <Fact>
     Public Sub CustomSelectionEntity_PassaLinhasEntrePaineisEFiltra()
         Dim LSel As New CustomSelectionEntity
-        Mostrar(LSel)
+        Mostrar(FForm, LSel)
         LSel.ConfigDataTable({New DataColumn("ID", GetType(Integer)), New DataColumn("Nome", GetType(String))})
         Dim LOrigem As New DataTable
         LOrigem.Columns.Add("ID", GetType(Integer))
@@ -377,7 +371,7 @@ Public Class ControlsTests
         For Each LCor In {Color.Red, Color.Lime, Color.Blue}
             LBotao.StateList.Add(New ToggleState With {.Value = LCor.Name, .Text = LCor.Name, .Image = Quadrado(LCor)})
         Next
-        Mostrar(LBotao)
+        Mostrar(FForm, LBotao)
         Assert.Equal("Red", LBotao.SelectedValue)
 
         Clicar(LBotao, 5, 5)
@@ -405,7 +399,7 @@ Public Class ControlsTests
         Dim LArvore As New TreeViewPlus With {.CheckBoxes = True, .Size = New Size(200, 200)}
         LArvore.Nodes.Add(LPai)
         LArvore.ExpandAll()
-        Mostrar(LArvore)
+        Mostrar(FForm, LArvore)
 
         ClicarCaixa(LArvore, LFilho1)
         Assert.Equal(CheckBoxState.Checked, LFilho1.Estado)
@@ -429,7 +423,7 @@ Public Class ControlsTests
         Dim LArvore As New TreeViewPlus With {.CheckBoxes = True, .Size = New Size(200, 200)}
         LArvore.Nodes.Add(LComum)
         LArvore.ExpandAll()
-        Mostrar(LArvore)
+        Mostrar(FForm, LArvore)
 
         ClicarCaixa(LArvore, LFilho)
         Assert.Equal(CheckBoxState.Indeterminate, LPai.Estado)
@@ -559,7 +553,7 @@ Public Class ControlsTests
         Dim LClicado As MenuItemPrivilegio = Nothing
         AddHandler LItem.Click, Sub(s, e) LClicado = DirectCast(s, MenuItemPrivilegio)
         LMenu.Items.Add(LItem)
-        Mostrar(LBarra, LEspera, LMenu)
+        Mostrar(FForm, LBarra, LEspera, LMenu)
 
         LBarra.SetProgress(40)
         Assert.Equal(40, LBarra.Value)

@@ -35,12 +35,6 @@ Public Class DbControlsTests
         Next
     End Sub
 
-    Private Sub Mostrar(ParamArray AControles() As Control)
-        FForm.Controls.AddRange(AControles)
-        FForm.Show()
-        Application.DoEvents()
-    End Sub
-
     Private Shared Function Textos(ACombo As ComboBox) As List(Of String)
         Return ACombo.Items.Cast(Of Object).Select(Function(i) ACombo.GetItemText(i)).ToList()
     End Function
@@ -53,7 +47,7 @@ Public Class DbControlsTests
         LAuto.DisplayMembers.Add(New DisplayMember With {.Field = "SigCor", .PercentSize = 40, .DisplayHeader = "Sigla"})
         Dim LAdd As Integer = 0
         AddHandler LAuto.AddButtonClick, Sub() LAdd += 1
-        Mostrar(LAuto)
+        Mostrar(FForm, LAuto)
         Dim LCombo = LAuto.Controls.OfType(Of ComboBox)().Single()
 
         Teclar(LCombo, "Ve")
@@ -83,7 +77,7 @@ Public Class DbControlsTests
         Dim LCombo As New ComboBoxButtom With {.TableName = FTabela, .DisplayMember = "NomCor", .ValueMember = "NidCor"}
         Dim LCliques As New List(Of Object)
         AddHandler LCombo.OnButtonClick, Sub(s) LCliques.Add(s)
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
         LCombo.CarregarItens()
         Assert.Equal({"", "Amarelo", "Azul", "Verde", "Vermelho", "Violeta"}, Textos(LCombo.ComboBox))
 
@@ -107,7 +101,7 @@ Public Class DbControlsTests
         TestDatabase.Execute("INSERT INTO tsequence (NomSequence, ValSequence) VALUES (@p0, 41)", FTabela)
         Dim LCombo As New ComboBoxSuggestAppend With {.Table = FTabela, .FieldNid = "NidCor", .FieldDisplay = "NomCor", .FieldCod = "CodCor", .FieldsTable = ACampos,
                                                        .FieldOrder = "NomCor", .Filter = New DBFilter("NomCor", "Azul", CompareOperator.Different)}
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
         LCombo.InitializeComboBox()
         Assert.Equal({"", "Amarelo", "Verde", "Vermelho", "Violeta"}, Textos(LCombo.ComboBox))
         Assert.Equal(-1, LCombo.SelectedIndex)
@@ -144,7 +138,7 @@ Public Class DbControlsTests
     Public Sub L23_ComboBoxPessoa_DigitarCarregaEscolheConfereESalva()
         Dim LIds = NovasPessoas("Maria", "Marcos", "Ana")
         Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
-        Mostrar(LPessoa)
+        Mostrar(FForm, LPessoa)
         LPessoa.InitializeComboBox()
 
         Teclar(LPessoa.ComboBox, FMarca & " Ma")
@@ -182,7 +176,7 @@ Public Class DbControlsTests
     Public Sub L23_ComboBoxPessoa_BuscaOTextoDigitadoComATeclaFinal()
         NovasPessoas("Joana", "Jonas", "Júlia")
         Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
-        Mostrar(LPessoa)
+        Mostrar(FForm, LPessoa)
         LPessoa.InitializeComboBox()
 
         Teclar(LPessoa.ComboBox, FMarca & " Jo")
@@ -206,7 +200,7 @@ Public Class DbControlsTests
         TestDatabase.Execute("INSERT INTO i7d_" & FMarca & " VALUES (@p0, '12345678900'), (@p1, '')", LIds(0), LIds(1))
         Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .TableJoin = "i7d_" & FMarca, .FieldJoinMaster = "NidPessoa",
                                                 .FieldJoinDetail = "NidDocPessoa", .CampoDiferenciador = "DesCpf", .EtiquetaDiferenciador = "CPF "}
-        Mostrar(LPessoa)
+        Mostrar(FForm, LPessoa)
         LPessoa.InitializeComboBox()
 
         Teclar(LPessoa.ComboBox, FMarca & " Ma")
@@ -221,7 +215,7 @@ Public Class DbControlsTests
     <Fact>
     Public Sub L25_ValueComboBox_PopulaPorTabelaEPorConsultaComEmBranco()
         Dim LCombo As New ValueComboBox With {.Width = 200}
-        Mostrar(LCombo)
+        Mostrar(FForm, LCombo)
 
         LCombo.Popula(FTabela, "NomCor", "NidCor", AAddRegistroVazio:=True)
         Assert.Equal({"", "Amarelo", "Azul", "Verde", "Vermelho", "Violeta"}, Textos(LCombo))
@@ -271,7 +265,7 @@ Public Class DbControlsTests
     <Fact>
     Public Sub L26_ComboSelectionEntity_ChaveDigitadaPoeALinhaNaLista()
         Dim LSel As New SelecaoDeCores(FTabela)
-        Mostrar(LSel)
+        Mostrar(FForm, LSel)
 
         Teclar(LSel.ComboEdit.TextBox, "3")
         Clicar(LSel.Botao(">"))

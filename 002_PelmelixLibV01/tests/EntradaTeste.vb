@@ -34,6 +34,13 @@ Friend Module EntradaTeste
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Põe os controles no Form e o mostra.</summary>
+    Sub Mostrar(AForm As Form, ParamArray AControles() As Control)
+        AForm.Controls.AddRange(AControles)
+        AForm.Show()
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>O mouse vai ao ponto do controle e clica com o botão esquerdo.</summary>
     Sub Clicar(AControle As Control, Optional AX As Integer = 5, Optional AY As Integer = 5)
         Mensagem(AControle, &H200, 0, (AY << 16) Or AX)
