@@ -91,7 +91,7 @@ Public Class RTFEditorTests
     ''' </summary>
     <Fact>
     Public Sub L37_EditorFormataUmaSelecaoDeFontesMistas()
-        Digitar(FCaixa, "Primeira Segunda.")
+        Digitar(FCaixa, "Primeira Segunda." & vbCr & "Terceira linha")
         Dim LFace = "DejaVu Serif"
         Selecionar(FCaixa, 0, 8)
         FEditor.cmbFontes.SelectedItem = LFace
@@ -116,6 +116,16 @@ Public Class RTFEditorTests
             FCaixa.Select(3, 0)
             Assert.Equal(LBotao.Item2, FCaixa.SelectionAlignment)
         Next
+        ' Depois de uma seleção vazia, a palavra selecionada com o mouse mostra o seu estado na
+        ' barra, e o sublinhado se soma aos outros estilos.
+        Selecionar(FCaixa, 27, 32)
+        ClicarItem("btnBold")
+        ClicarItem("btnItalic")
+        FCaixa.Select(3, 0)
+        Arrastar(FCaixa, 32, 27)
+        Assert.True(FEditor.btnBold.Checked AndAlso FEditor.btnItalic.Checked)
+        ClicarItem("btnUnderline")
+        Assert.Equal({"DejaVu Sans 10 " & LEstilo}, Fontes(FCaixa, 27, 32))
     End Sub
 
     ''' <summary>Arrasta o mouse, botão esquerdo apertado, do caractere ADe ao AAte.</summary>

@@ -41,15 +41,9 @@ Public Class PrintRichTextBox
 
     Protected Overrides Sub OnSelectionChanged(e As EventArgs)
         If FPercorrendo Then Return
-        ' Mono's SelectionFont uses the length last set from code, which keys and mouse keep.
-        If SelectionLength = 0 Then
-            FPercorrendo = True
-            Try
-                SelectionLength = 0
-            Finally
-                FPercorrendo = False
-            End Try
-        End If
+        ' Mono's SelectionFont uses the length last set from code, which keys and mouse keep: it
+        ' gets the real one (the field is missing where that is not so).
+        GetType(TextBoxBase).GetField("selection_length", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.SetValue(Me, SelectionLength)
         MyBase.OnSelectionChanged(e)
     End Sub
 
