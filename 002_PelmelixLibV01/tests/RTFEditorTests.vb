@@ -87,7 +87,8 @@ Public Class RTFEditorTests
     ''' <summary>
     ''' L37: digita duas palavras, muda face e tamanho da primeira pelos combos, e sobre as duas
     ''' (fontes mistas) liga negrito, itálico e sublinhado pelos botões; cada uma guarda a sua
-    ''' fonte. Depois alinha pelos botões.
+    ''' fonte. Depois alinha pelos botões, e numa segunda linha soma estilos a uma palavra
+    ''' selecionada com o mouse.
     ''' </summary>
     <Fact>
     Public Sub L37_EditorFormataUmaSelecaoDeFontesMistas()
