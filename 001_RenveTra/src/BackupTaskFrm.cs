@@ -6,6 +6,7 @@ using System.DirectoryServices;
 using System.Windows.Forms;
 using Pelmelix.Lib.V01;
 using System.IO;
+using System.Security.Principal;
 
 namespace RenveTra
 {
@@ -97,7 +98,9 @@ namespace RenveTra
                 usr.CommitChanges();
 
                 DirectoryEntry grp;
-                grp = dir.Children.Find("Administrators", "group");
+                //O grupo dos Administradores pelo seu SID, pois o nome muda com o idioma do Windows (Administradores)
+                string sGrupo = new SecurityIdentifier(WellKnownSidType.BuiltinAdministratorsSid, null).Translate(typeof(NTAccount)).Value;
+                grp = dir.Children.Find(sGrupo.Substring(sGrupo.LastIndexOf('\\') + 1), "group");
                 if (grp != null)
                 {
                     grp.Invoke("Add", new object[] { usr.Path.ToString() });
@@ -194,6 +197,11 @@ namespace RenveTra
                 //Cria o Argumento para criar as tarefas do agendador via tarefa
                 p.StartInfo.Arguments = "/create /f /tn \"Pelmelix Backup " + sChkDay + "\" /sc weekly /mo " + weeks + " /d " + item + " /st " + time + " /ru \"" + user.Replace("\"", "\\\"") + "\" /rp \"" + pass.Replace("\"", "\\\"") + "\" /tr \"'" + sBatFilePath + "'\""; 
                 p.Start();
+                p.WaitForExit();
+                if (p.ExitCode != 0)
+                {
+                    throw new Exception("O Agendador de Tarefas recusou o Backup de " + sChkDay + " (código " + p.ExitCode + ")");
+                }
 
                 Application.DoEvents();
             }

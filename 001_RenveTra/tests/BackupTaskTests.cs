@@ -198,5 +198,21 @@ namespace RenveTra.Tests
             Assert.Empty(EsperarTarefas(0));
             Assert.Empty(Directory.GetFiles(FComandos, "Backup_" + FBanco + "_*.bat"));
         }
+
+        /// <summary>Uma hora que o Agendador recusa: o erro é mostrado, não o sucesso, e o formulário fica aberto.</summary>
+        [Fact]
+        public void RecusaDoAgendadorEhMostradaComoErro()
+        {
+            Executar(f =>
+            {
+                Campo<TextBox>(f, "txtPassword").Text = "s3nha";
+                Campo<DomainUpDown>(f, "dudHours").Text = "25";
+                Clicar(f, "btnSetBackupTask");
+            }, DialogResult.No, f => Clicar(f, "btnClose"));
+
+            Assert.True(FTerminou, "o programa não terminou ao clicar Fechar");
+            Assert.Equal(new[] { "Ocorreu um erro no agendamento: " + Environment.NewLine + "O Agendador de Tarefas recusou o Backup de SEG (código 1)" }, FMensagens);
+            Assert.Empty(EsperarTarefas(0));
+        }
     }
 }
