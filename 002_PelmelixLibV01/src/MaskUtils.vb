@@ -78,7 +78,7 @@ Public Class MaskUtils
         Return lMask.PadRight(ASize, CChar(lMask))
     End Function
     Public Shared Function GetMaskForRequiredDigits(ByVal ASize As Integer) As String
-        Dim lMask As String = "#"
+        Dim lMask As String = "0"
         Return lMask.PadRight(ASize, CChar(lMask))
     End Function
     Public Shared Function GetMaskForCAT() As String

@@ -27,7 +27,7 @@ Public Class PathUtils
         Dim lRetorno As String = String.Empty
 
         If lListOfTokens.Length > 0 Then
-            lRetorno = AAbsolutePath.Remove(AAbsolutePath.LastIndexOf(lListOfTokens(lListOfTokens.Length - 1)))
+            lRetorno = AAbsolutePath.Substring(0, AAbsolutePath.Length - CStr(lListOfTokens(lListOfTokens.Length - 1)).Length)
         End If
 
         Return lRetorno

@@ -52,6 +52,13 @@ Public Class FormatterTests
         Assert.Equal(AEsperado, String.Format(Formatador(AClasse), "{0}", AValor))
     End Sub
 
+    ' Um CID lido de uma coluna numérica; o município Nothing dá vazio, como nos demais formatadores.
+    <Fact>
+    Public Sub CIDNumericoEMunicipioNada()
+        Assert.Equal("123.4", New CIDFormatter().Format(1234))
+        Assert.Equal("", New MunicipioFormatter().Format(Nothing))
+    End Sub
+
     <Theory>
     <InlineData(TipoFone.IncluiDDD, "1134567890", "(11) 3456-7890")>
     <InlineData(TipoFone.Internacional, "0551134567890", "+055 (11) 3456-7890")>

@@ -7,7 +7,7 @@ Imports Pelmelix.Lib.V01.Helpers
 Public Class UtilsTests
 
     Private Shared Function Data(ATexto As String) As Date
-        Return Date.ParseExact(ATexto, "yyyy-MM-dd", CultureInfo.InvariantCulture)
+        Return Date.ParseExact(ATexto, {"yyyy-MM-dd", "yyyy-MM-dd HH:mm"}, CultureInfo.InvariantCulture, DateTimeStyles.None)
     End Function
 
     ' L46: a máscara numa MaskedTextBox, com os separadores da cultura.
@@ -34,6 +34,12 @@ Public Class UtilsTests
         Assert.Equal("####\.##\.####", MaskUtils.GetMaskForNCM(10))
         Assert.Equal(">&&&&", MaskUtils.GetMaskForUpper(4))
         Assert.Equal(">&", MaskUtils.GetMaskForUpper(0))
+        ' Dígitos obrigatórios: a máscara só fica completa com todos.
+        Using LCaixa As New MaskedTextBox(MaskUtils.GetMaskForRequiredDigits(3)) With {.Text = "12"}
+            Assert.False(LCaixa.MaskCompleted)
+            LCaixa.Text = "123"
+            Assert.True(LCaixa.MaskCompleted)
+        End Using
     End Sub
 
     ' L47: os feriados nacionais de data fixa de um ano.
@@ -67,6 +73,7 @@ Public Class UtilsTests
     <InlineData(AgrupamentoEnum.QUINZENAL, "2024-02-16", "2024-02-29", "2024-12-31", "2ª Quin fev 2024", 13)>
     <InlineData(AgrupamentoEnum.MENSAL, "2024-02-10", "2024-02-29", "2024-12-31", "fev 2024", 19)>
     <InlineData(AgrupamentoEnum.MENSAL, "2024-02-10", "2024-02-20", "2024-02-20", "fev 2024", 10)>
+    <InlineData(AgrupamentoEnum.MENSAL, "2024-02-10", "2024-02-20", "2024-02-20 23:59", "fev 2024", 10)>
     <InlineData(AgrupamentoEnum.TRIMESTRAL, "2023-01-10", "2023-04-09", "2023-12-31", "jan 2023 \nabr 2023", 89)>
     <InlineData(AgrupamentoEnum.SEMESTRAL, "2024-01-01", "2024-06-30", "2024-12-31", "1º Sem 2024", 181)>
     <InlineData(AgrupamentoEnum.SEMESTRAL, "2024-07-01", "2024-10-15", "2024-10-15", "2º Sem 2024", 106)>
@@ -119,6 +126,7 @@ Public Class UtilsTests
     <Theory>
     <InlineData("C:\dados\backup.sql", "C:\dados\")>
     <InlineData("C:\dados\dados", "C:\dados\")>
+    <InlineData("C:\dados\", "C:\dados\")>
     <InlineData("C:\backup\bkp\bkp.bat\bkp.bat", "C:\backup\bkp\bkp.bat\")>
     Public Sub DiretorioDoCaminho(ACaminho As String, AEsperado As String)
         Assert.Equal(AEsperado, PathUtils.ExtractDirectoryPath(ACaminho))

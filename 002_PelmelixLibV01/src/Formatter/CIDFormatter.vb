@@ -19,7 +19,7 @@ Namespace Formatter
 
             ' Only 4-character values get a dot after the third character, so "ABCD" becomes
             ' "ABC.D". Any other length is returned as it is.
-            If AObject.Length = 4 Then
+            If vValue.Length = 4 Then
                 Return vValue.Chars(0) + vValue.Chars(1) + vValue.Chars(2) + "." + vValue.Chars(3)
             Else
                 Return vValue

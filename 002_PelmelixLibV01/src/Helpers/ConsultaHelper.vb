@@ -99,7 +99,7 @@ Public Class ConsultaHelper
         ' Pulls the end back so no sub-period runs past the overall end date.
         Dim DatTest As DateTime = ADatInicioSubPeriodo.AddDays(lAvanco).Date
         If DatTest.CompareTo(ADatFinalGeral.Date) > 0 Then
-            Dim DiferencaTeste = ADatInicioSubPeriodo.AddDays(lAvanco) - ADatFinalGeral
+            Dim DiferencaTeste = DatTest - ADatFinalGeral.Date
             lAvanco = lAvanco - DiferencaTeste.Days
         End If
 
