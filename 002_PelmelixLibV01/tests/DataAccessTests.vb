@@ -106,6 +106,27 @@ Public Class DataAccessTests
         End Using
     End Sub
 
+    ''' <summary>newConnection opens the string it is given (here with a closing ";"), though the active one is cached.</summary>
+    <Fact>
+    Public Sub L2_ConexaoAbreACadeiaInformada()
+        DBConnection.newCustomConnection("").Dispose()
+        Using LConn = DBConnection.newConnection(TestDatabase.StoredConnectionString() & ";Character Set=latin1;")
+            LConn.Open()
+            Assert.Equal("latin1", DBCommand.newCommand("SELECT @@character_set_client", LConn).ExecuteScalar())
+        End Using
+    End Sub
+
+    ''' <summary>Threads asking at once for a connection not yet cached, as in a web application, all get its string.</summary>
+    <Fact>
+    Public Sub L2_PedidosSimultaneosDeUmaConexaoNova()
+        Dim LCadeia = TestDatabase.StoredConnectionString()
+        For LVez = 1 To 10
+            Dim LNome = "dat_" & Guid.NewGuid().ToString("N")
+            Dim LPedidos = Enumerable.Range(0, 4).Select(Function(i) Threading.Tasks.Task.Run(Function() DBConnection.GetDecryptedConnectionString(LCadeia, LNome, TestDatabase.ProviderName))).ToArray()
+            Assert.All(Threading.Tasks.Task.WhenAll(LPedidos).Result, Sub(c) Assert.Contains("password=pelmelix", c.ToLower()))
+        Next
+    End Sub
+
     ''' <summary>A DAO on a transaction of another named connection (SQLite, which Mono registers).</summary>
     <Fact>
     Public Sub L2_DaoSobreTransacaoDeConexaoNomeadaUsaOProvedorDela()

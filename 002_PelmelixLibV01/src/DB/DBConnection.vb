@@ -4,10 +4,11 @@ Imports System.Data.Common
 Namespace DB
 Public Class DBConnection
     ''' <summary>
-    ''' This caches the final connection strings by connection name. Entries stay until
-    ''' ClearConnection is called.
+    ''' This caches the final connection strings by connection name (by the string itself for
+    ''' newConnection(AConnectionString)). Entries stay until ClearConnection is called. Requests
+    ''' from several threads may read and fill it at once.
     ''' </summary>
-    Private Shared FMyConnections As New Generic.Dictionary(Of String, String)
+    Private Shared FMyConnections As New Concurrent.ConcurrentDictionary(Of String, String)
 
     ''' <summary>
     ''' Captura a cadeia de conexão da conexão passada por parâmetro.
@@ -44,9 +45,8 @@ Public Class DBConnection
     Public Shared Function newConnection(ByVal AConnectionString As String) As IDbConnection
         Dim Conn As IDbConnection = DBFactory.Instance("").CreateConnection()
 
-        ' The cache is keyed by the active connection name, so once that name is cached, the
-        ' string passed in is ignored.
-        Conn.ConnectionString = GetDecryptedConnectionString(AConnectionString, DBStoredConnections.Instance().ActiveConnectionName, "")
+        ' The cache is keyed by the string passed in, read with the active connection's provider.
+        Conn.ConnectionString = GetDecryptedConnectionString(AConnectionString, AConnectionString, DBFactory.Provider())
 
         Return Conn
     End Function
@@ -95,6 +95,8 @@ Public Class DBConnection
 
             ' Vamos adicionando as outras propriedades, tipo... todos os "Se Não" do Conn.String !
             For Each BM As String In AConnectionString.Split(";")
+                ' A blank segment, as after a closing semicolon, holds no property.
+                If BM.Trim() = "" Then Continue For
                 Dim VName As String = BM.Substring(0, BM.IndexOf("="))
                 Dim VVal As String = BM.Substring(BM.IndexOf("=") + 1).Replace("""", "")
 
@@ -115,7 +117,7 @@ Public Class DBConnection
 
             ' Por enquanto vamos OuPaRmOS o SQL CE!..
             If AProviderName = "System.Data.SqlServerCe.3.5" OrElse AProviderName = "System.Data.OleDb" Then
-                FMyConnections.Add(AConnectionName, RB.ToString)
+                FMyConnections(AConnectionName) = RB.ToString
                 Return RB.ToString
             End If
 
@@ -127,7 +129,7 @@ Public Class DBConnection
         End If
 
         ' Cadeia de conexão gerada.
-        FMyConnections.Add(AConnectionName, RString)
+        FMyConnections(AConnectionName) = RString
 
         ' Retornando.
         Return RString
