@@ -197,6 +197,9 @@ Public Class DataAccessTests
         Assert.Equal({LTag & " Caio", LTag & " Bia", LTag & " Ana"}, Coluna(LDao, "NomPessoa"))
         Assert.True(LDao.Locate("NidPessoa;NomPessoa", New Object() {LIds(0), LTag & " Ana"}))
         Assert.Equal(2, LDao.RowNo)
+        LDao.Fill("SELECT NidPessoa, NULLIF(NomPessoa, '" & LTag & " Ana') AS NomPessoa FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
+        Assert.True(LDao.Locate("NomPessoa;NidPessoa", New Object() {LTag & " Bia", LIds(1)}))
+        Assert.Equal(1, LDao.RowNo)
     End Sub
 
     <Fact>

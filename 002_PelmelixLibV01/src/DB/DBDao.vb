@@ -458,7 +458,7 @@ Namespace DB
                     ' They run only on a connection opened here; a connection the caller opened
                     ' keeps its own settings.
                     If ("System.Data.OracleClient").Equals(FProviderName) OrElse ("Oracle.DataAccess.Client").Equals(FProviderName) OrElse ("Oracle.ManagedDataAccess.Client").Equals(FProviderName) Then
-                        Dim InitOraCommand As IDbCommand = DBCommand.newCommand("", FConnection, "")
+                        Dim InitOraCommand As IDbCommand = DBCommand.newCommand("", FConnection, FConnectionName)
                         InitOraCommand.CommandText = "ALTER SESSION set NLS_SORT=BINARY_CI"
                         InitOraCommand.ExecuteNonQuery()
                         InitOraCommand.CommandText = "ALTER SESSION set NLS_COMP=LINGUISTIC"
@@ -600,8 +600,7 @@ Namespace DB
         ''' <summary>
         ''' AKeyFields lists field names separated by ";", matched by position against AKeyValues,
         ''' which needs at least as many entries. For "Id;Code" with {5, "A"}, a row matches when Id
-        ''' = 5 and Code = "A". Unlike the single-field form, DBNull fields are not skipped before
-        ''' comparing.
+        ''' = 5 and Code = "A". As in the single-field form, a DBNull field never matches.
         ''' </summary>
         Public Overloads Function Locate(ByVal AKeyFields As String, ByVal AKeyValues As Object()) As Boolean
             Dim Result As Boolean = False
@@ -624,8 +623,8 @@ Namespace DB
                         RecCount = 0
                         For i = 0 To Num - 1
                             TempValue = DataTable.Rows(RowIndex).Item(Ar(i))
-                            ' The first field that differs ends the check for this row.
-                            If TempValue = AKeyValues(i) Then
+                            ' The first field that differs, or is DBNull, ends the check for this row.
+                            If TempValue IsNot System.DBNull.Value AndAlso TempValue = AKeyValues(i) Then
                                 RecCount += 1
                             Else
                                 Exit For
