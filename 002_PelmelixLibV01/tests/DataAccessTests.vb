@@ -313,6 +313,10 @@ Public Class DataAccessTests
         Dim LDao As New DBDao("")
         LDao.Fill(LQuery)
         Assert.Equal({"Ana caneta", "Bia caderno", "Caio borracha"}, LDao.DataTable.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)).Substring(LTag.Length + 1) & " " & CStr(r("Item"))))
+        LQuery.ClearFilters()
+        LQuery.AddFilter("tpessoa.NidPessoa", New Integer() {}, CompareOperator.In)
+        LDao.Fill(LQuery)
+        Assert.Equal(0, LDao.RowCount)
     End Sub
 
     Public Class PessoaModelo

@@ -299,6 +299,8 @@ Namespace DB
 						LFirst = False
 						LNdx += 1
 					Next
+					' An empty collection matches no row; "IN ()" is no valid SQL.
+					If LFirst Then Return " 1 = 0 "
 				End If
 				LParam = String.Format("({0})", LParams)
 			End If
