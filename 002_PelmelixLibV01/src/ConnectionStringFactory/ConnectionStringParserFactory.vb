@@ -25,9 +25,9 @@ Namespace ConnectionStringFactory
 
                 Me.DBConnectionStringBuilder = LDB.CreateConnectionStringBuilder
             Catch ex As Exception
-                ' An unregistered provider only shows this message, and DBConnectionStringBuilder
-                ' stays Nothing.
+                ' An unregistered provider shows this message, and the parser is not built.
                 MsgBox("Provedor não encontrado")
+                Throw
             End Try
         End Sub
 

@@ -28,14 +28,15 @@ Namespace ConnectionStringFactory
                     Else
                         DirectCast(Me.Control, Controls.MySQLConnectionEntity).RespectBinaryFlags = False
                     End If
-                    ' UseWebDB is True when commandinterceptors holds non-blank text, so " " gives
-                    ' False. If the key exists but its value is Nothing, UseWebDB keeps its
-                    ' earlier value.
+                    ' UseWebDB is True when commandinterceptors holds non-blank text, so " " or
+                    ' Nothing gives False.
                     If .ContainsKey("commandinterceptors") Then
                         Dim LCommandInterceptors As Object
                         LCommandInterceptors = .Item("commandinterceptors")
                         If LCommandInterceptors IsNot Nothing Then
                             DirectCast(Me.Control, Controls.MySQLConnectionEntity).UseWebDB = LCommandInterceptors.ToString.Trim.Length > 0
+                        Else
+                            DirectCast(Me.Control, Controls.MySQLConnectionEntity).UseWebDB = False
                         End If
 
                     Else
