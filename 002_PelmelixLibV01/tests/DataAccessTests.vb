@@ -338,7 +338,7 @@ Public Class DataAccessTests
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Ana", "Bia")
         Dim LDao As New DBDao("")
-        LDao.Fill("SELECT NidPessoa, NomPessoa, CAST(NULL AS DATE) AS Vazio FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
+        LDao.Fill("SELECT NidPessoa, NomPessoa, CAST(NULL AS DATE) AS Vazio, 1.5 AS Valor FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
         Dim LRow = LDao.DataTable.Rows(0)
         Assert.Equal(LIds(0), DBUtils.ColumnAsInteger(LRow, "NidPessoa"))
         Assert.Equal(CDec(LIds(0)), DBUtils.ColumnAsDecimal(LRow, "NidPessoa"))
@@ -352,6 +352,9 @@ Public Class DataAccessTests
 
         Dim LDistintas = DBUtils.DataTableSelectDistinct(LDao.DataTable, "NomPessoa")
         Assert.Equal({LTag & " Ana", LTag & " Bia"}, LDistintas.Select(Function(r) CStr(r("NomPessoa"))))
+        For Each LCampo In {"Vazio", "Valor"}
+            Assert.Single(DBUtils.DataTableSelectDistinct(LDao.DataTable, LCampo))
+        Next
     End Sub
 
     <Fact>

@@ -11,7 +11,8 @@ Public Class DBConst
 
 	''' <summary>
 	''' Renders a literal into the SQL text itself. Nothing and DBNull give NULL, and quotes are
-	''' doubled: O'Brien gives 'O''Brien'. Other types use ToString under the current culture.
+	''' doubled: O'Brien gives 'O''Brien'. Other types use the invariant culture, so 1.5 stays 1.5
+	''' whatever the thread's culture.
 	''' </summary>
 	Public Overrides Function GetText() As String
 		If Value Is Nothing OrElse DBNull.Value.Equals(Value) Then
@@ -21,9 +22,9 @@ Public Class DBConst
 			Case TypeCode.[String]
 				Return String.Format("'{0}'", Value.ToString().Replace("'", "''"))
 			Case TypeCode.DateTime
-				Return String.Format("'{0:yyyy-MM-dd HH:mm:ss}'", Value)
+				Return String.Format(Globalization.CultureInfo.InvariantCulture, "'{0:yyyy-MM-dd HH:mm:ss}'", Value)
 			Case Else
-				Return Value.ToString()
+				Return Convert.ToString(Value, Globalization.CultureInfo.InvariantCulture)
 		End Select
 	End Function
 End Class

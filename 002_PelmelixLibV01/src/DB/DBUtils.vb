@@ -727,10 +727,11 @@ Public Class DBUtils
             Dim Retorno As String = ""
 
             For Each Field As String In AListFiels
-                ' Each value goes into the filter as a literal (DBConst: text quoted with quotes doubled).
-                ' For example, fields "A;B" on a row with A=1 and B="x" give "A = 1  AND B = 'x' "
-                ' once the cut below is applied.
-                Retorno = Retorno & Field & " = " & New DBConst(ARow(Field)).GetText() & "  AND "
+                ' Each value goes into the filter as a literal (DBConst: text quoted with quotes doubled),
+                ' and a null as IS NULL, since = NULL matches no row. For example, fields "A;B;C" on a
+                ' row with A=1, B="x" and C null give "A = 1  AND B = 'x'  AND C IS NULL " once the cut
+                ' below is applied.
+                Retorno = Retorno & Field & If(IsDBNull(ARow(Field)), " IS NULL", " = " & New DBConst(ARow(Field)).GetText()) & "  AND "
             Next
 
             ' The appended "  AND " is six characters long, but only five are removed, so a single
