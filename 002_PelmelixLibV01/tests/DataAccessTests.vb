@@ -355,6 +355,11 @@ Public Class DataAccessTests
         For Each LCampo In {"Vazio", "Valor"}
             Assert.Single(DBUtils.DataTableSelectDistinct(LDao.DataTable, LCampo))
         Next
+
+        ' A column going from null to a value, or back, is an edit; null on both sides is not.
+        Dim LOriginal = DBUtils.CloneRow(LRow)
+        LRow("Vazio") = FData
+        Assert.Equal({True, True, False}, {DBUtils.WasEdited(LRow, LOriginal), DBUtils.WasEdited(LOriginal, LRow), DBUtils.WasEdited(DBUtils.CloneRow(LOriginal), LOriginal)})
     End Sub
 
     <Fact>

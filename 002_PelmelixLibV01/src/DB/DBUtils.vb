@@ -1025,11 +1025,12 @@ Public Class DBUtils
         ElseIf Not ADataRowViewOriginal Is Nothing AndAlso ADataRowViewCurrent Is Nothing Then
             Return True
         End If
-        ' Columns are compared by index over the original row's table. A comparison that throws is
-        ' treated as no change for that column.
+        ' Columns are compared by index over the original row's table. A column null on one side
+        ' only is a change, and null on both is not. A comparison that throws is treated as no
+        ' change for that column.
         For Index As Integer = 0 To ADataRowViewOriginal.Table.Columns.Count - 1
             Try
-                If ADataRowViewCurrent(Index) <> ADataRowViewOriginal(Index) Then
+                If IsDBNull(ADataRowViewCurrent(Index)) <> IsDBNull(ADataRowViewOriginal(Index)) OrElse ADataRowViewCurrent(Index) <> ADataRowViewOriginal(Index) Then
                     Return True
                 End If
             Catch
