@@ -211,6 +211,11 @@ Public Class DataAccessTests
         LDao.Update(DataRowState.Deleted)
         Assert.Null(NomeNoBanco(LIds(1)))
         Assert.Equal(LTag & " Ana", NomeNoBanco(LIds(0)))
+        ' The delete already sent is not sent again with the next change.
+        LDao.FirstRow()
+        LDao.FieldAsString("NomPessoa") = LTag & " Ana Editada"
+        LDao.Update()
+        Assert.Equal(LTag & " Ana Editada", NomeNoBanco(LIds(0)))
     End Sub
 
     <Fact>

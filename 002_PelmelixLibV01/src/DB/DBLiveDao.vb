@@ -103,11 +103,17 @@ Namespace DB
 
         Public Sub Update(ByVal ADataRowState As System.Data.DataRowState)
             ' GetChanges returns Nothing when no row has the given state, and then nothing is
-            ' sent.
+            ' sent. The copy is what gets sent, so the rows of DataTable it came from are accepted
+            ' afterwards, or a later Update would send them again.
             Dim dsChanged As DataSet = FDataSet.GetChanges(ADataRowState)
 
             If Not dsChanged Is Nothing Then
                 DoUpdate(dsChanged)
+                If Not IsEmpty Then
+                    For Each LRow As DataRow In DataTable.Rows.Cast(Of DataRow).Where(Function(r) (r.RowState And ADataRowState) <> 0).ToList()
+                        LRow.AcceptChanges()
+                    Next
+                End If
             End If
 
         End Sub
