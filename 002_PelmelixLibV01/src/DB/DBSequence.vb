@@ -27,7 +27,7 @@ Namespace DB
                 connection = DBConnection.newCustomConnection(AConnectionName)
             End If
 
-            Dim cQuery As New DBQueryBuilder("tsequence")
+            Dim cQuery As New DBQueryBuilder(AConnectionName, "tsequence")
             cQuery.AddFilter("NomSequence", AName, CompareOperator.Equals, LogicOperator.And)
             ' The name matches as given or upper-cased, so "order" finds a row stored as "order"
             ' or as "ORDER".
@@ -42,6 +42,8 @@ Namespace DB
                     Try
 
                         cadSeq.Fill(cQuery)
+                        ' Where both forms are stored, the row with the name as given is the one used.
+                        cadSeq.Locate("NomSequence", AName)
 
                         ' First use of a name inserts a row starting from 0, so the first call
                         ' with increment 1 returns 1.
