@@ -235,6 +235,11 @@ Public Class DataAccessTests
         LDao.Update(DataRowState.Deleted)
         Assert.Null(NomeNoBanco(LIds(1)))
         Assert.Equal(LTag & " Ana", NomeNoBanco(LIds(0)))
+        ' The delete already sent is not sent again with the next change.
+        LDao.FirstRow()
+        LDao.FieldAsString("NomPessoa") = LTag & " Ana Editada"
+        LDao.Update()
+        Assert.Equal(LTag & " Ana Editada", NomeNoBanco(LIds(0)))
     End Sub
 
     <Fact>
@@ -366,7 +371,7 @@ Public Class DataAccessTests
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Ana", "Bia")
         Dim LDao As New DBDao("")
-        LDao.Fill("SELECT NidPessoa, NomPessoa, CAST(NULL AS DATE) AS Vazio FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
+        LDao.Fill("SELECT NidPessoa, NomPessoa, CAST(NULL AS DATE) AS Vazio, 1.5 AS Valor FROM tpessoa WHERE NomPessoa LIKE '" & LTag & "%' ORDER BY NidPessoa")
         Dim LRow = LDao.DataTable.Rows(0)
         Assert.Equal(LIds(0), DBUtils.ColumnAsInteger(LRow, "NidPessoa"))
         Assert.Equal(CDec(LIds(0)), DBUtils.ColumnAsDecimal(LRow, "NidPessoa"))
@@ -380,6 +385,14 @@ Public Class DataAccessTests
 
         Dim LDistintas = DBUtils.DataTableSelectDistinct(LDao.DataTable, "NomPessoa")
         Assert.Equal({LTag & " Ana", LTag & " Bia"}, LDistintas.Select(Function(r) CStr(r("NomPessoa"))))
+        For Each LCampo In {"Vazio", "Valor"}
+            Assert.Single(DBUtils.DataTableSelectDistinct(LDao.DataTable, LCampo))
+        Next
+
+        ' A column going from null to a value, or back, is an edit; null on both sides is not.
+        Dim LOriginal = DBUtils.CloneRow(LRow)
+        LRow("Vazio") = FData
+        Assert.Equal({True, True, False}, {DBUtils.WasEdited(LRow, LOriginal), DBUtils.WasEdited(LOriginal, LRow), DBUtils.WasEdited(DBUtils.CloneRow(LOriginal), LOriginal)})
     End Sub
 
     <Fact>

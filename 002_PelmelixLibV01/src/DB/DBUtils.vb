@@ -727,10 +727,11 @@ Public Class DBUtils
             Dim Retorno As String = ""
 
             For Each Field As String In AListFiels
-                ' Each value goes into the filter as a literal (DBConst: text quoted with quotes doubled).
-                ' For example, fields "A;B" on a row with A=1 and B="x" give "A = 1  AND B = 'x' "
-                ' once the cut below is applied.
-                Retorno = Retorno & Field & " = " & New DBConst(ARow(Field)).GetText() & "  AND "
+                ' Each value goes into the filter as a literal (DBConst: text quoted with quotes doubled),
+                ' and a null as IS NULL, since = NULL matches no row. For example, fields "A;B;C" on a
+                ' row with A=1, B="x" and C null give "A = 1  AND B = 'x'  AND C IS NULL " once the cut
+                ' below is applied.
+                Retorno = Retorno & Field & If(IsDBNull(ARow(Field)), " IS NULL", " = " & New DBConst(ARow(Field)).GetText()) & "  AND "
             Next
 
             ' The appended "  AND " is six characters long, but only five are removed, so a single
@@ -1024,11 +1025,12 @@ Public Class DBUtils
         ElseIf Not ADataRowViewOriginal Is Nothing AndAlso ADataRowViewCurrent Is Nothing Then
             Return True
         End If
-        ' Columns are compared by index over the original row's table. A comparison that throws is
-        ' treated as no change for that column.
+        ' Columns are compared by index over the original row's table. A column null on one side
+        ' only is a change, and null on both is not. A comparison that throws is treated as no
+        ' change for that column.
         For Index As Integer = 0 To ADataRowViewOriginal.Table.Columns.Count - 1
             Try
-                If ADataRowViewCurrent(Index) <> ADataRowViewOriginal(Index) Then
+                If IsDBNull(ADataRowViewCurrent(Index)) <> IsDBNull(ADataRowViewOriginal(Index)) OrElse ADataRowViewCurrent(Index) <> ADataRowViewOriginal(Index) Then
                     Return True
                 End If
             Catch
