@@ -69,9 +69,9 @@ Public class FixedLayoutDocument
 												 LoadFakePage()
 												 PageLayout.Print(FPrintPage)
 												 ' CopyCount counts repeats of the current page; Page
-												 ' advances only after CopyCount has reached Copies,
-												 ' and then CopyCount restarts at 0.
-												 If CopyCount < Copies Then
+												 ' advances once the page has printed Copies times
+												 ' (at least once), and then CopyCount restarts at 0.
+												 If CopyCount < Copies - 1 Then
 													 CopyCount += 1
 												 Else
 													 Page += 1
