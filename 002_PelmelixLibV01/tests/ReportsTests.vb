@@ -131,6 +131,29 @@ Public Class ReportsTests
         IO.File.Delete(LArq)
     End Sub
 
+    ''' <summary>
+    ''' L31: uma linha mais alta que a página vazia (uma observação de 200 linhas) sai cortada numa
+    ''' página só, e a linha seguinte na próxima; o relatório não gera páginas sem fim.
+    ''' </summary>
+    <Fact>
+    Public Sub L31_LinhaMaisAltaQueAPaginaNaoPrendeORelatorio()
+        Dim LTabela As New DataTable
+        LTabela.Columns.Add("Obs", GetType(String))
+        LTabela.Rows.Add(String.Join(vbLf, Enumerable.Range(1, 200)))
+        LTabela.Rows.Add("Fim")
+        Dim LRelatorio As New PrintDataTable With {.DataTable = LTabela, .Title = "Observações"}
+        LRelatorio.PrintColumns.Add(New PrintColumn("Obs", 300, "Obs"))
+        LRelatorio.PrintDocument.PrintController = New PreviewPrintController
+        Dim LPaginas = 0
+        ' Um relatório preso para aqui, em 10 páginas.
+        AddHandler LRelatorio.PrintDocument.PrintPage, Sub(s, e)
+                                                           LPaginas += 1
+                                                           e.Cancel = LPaginas >= 10
+                                                       End Sub
+        LRelatorio.Print()
+        Assert.Equal(2, LPaginas)
+    End Sub
+
     ''' <summary>Dados de 3 páginas: o cliente e o valor (com formatador) de cada uma.</summary>
     Private Function DadosDeTresPaginas() As List(Of PrintData)
         Return {"Ana", "Bruno", "Carla"}.SelectMany(Function(n, i) {New PrintData With {.Page = i, .Name = "Cliente", .Value = n},
@@ -154,11 +177,12 @@ Public Class ReportsTests
 
     ''' <summary>
     ''' L33: layout fixo de blocos de texto, dados e figura sobre 3 páginas de dados; cada página
-    ''' sai Copies vezes a mais, todas com o mesmo número de cópias.
+    ''' sai Copies vezes (uma vez com Copies 0), todas com o mesmo número de cópias.
     ''' </summary>
     <Theory>
     <InlineData(0, "Ana,Bruno,Carla")>
-    <InlineData(1, "Ana,Ana,Bruno,Bruno,Carla,Carla")>
+    <InlineData(1, "Ana,Bruno,Carla")>
+    <InlineData(2, "Ana,Ana,Bruno,Bruno,Carla,Carla")>
     Public Sub L33_LayoutFixoImprimeCadaPaginaComAsCopias(ACopias As Integer, AEsperado As String)
         Dim LToken = NomeUnico()
         Dim LLayout As New PrintPageLayout

@@ -261,11 +261,14 @@ Namespace Reports
 				FPrintColumns.Justify(CSng(FPrintPage.PrintPageArgs.MarginBounds.Width))
 			End If
 			DoPrintHeader(e)
+			Dim FirstRowYPos As Single = FPrintPage.YPos
 			Do While Not EndOfDataTable AndAlso Not FPrintPage.EndOfPage()
 				' The row is measured before it is drawn so its height can be tested against the
 				' space left on the page.
 				DetailHeight = FPrintColumns.SetTextFromRow(CType(FSelectedRows(CInt(FRowIndex)), DataRow), e.Graphics)
-				If FPrintPage.IsPrintable(DetailHeight) Then
+				' A row taller than an empty page is printed anyway, cut at the foot, so the
+				' report still moves on.
+				If FPrintPage.IsPrintable(DetailHeight) OrElse FPrintPage.YPos = FirstRowYPos Then
 					If ImproveView Then
 						' FBrush keeps its value across rows and pages, so shading goes on
 						' alternating over page breaks; it starts as Nothing, so the first row is
