@@ -104,6 +104,27 @@ Public Class MasterDetailTests
         Assert.Equal("MD", LPaginas(2))
     End Sub
 
+    ''' <summary>
+    ''' Um item mais alto que a página vazia (uma descrição de 200 linhas) segue o seu pedido na
+    ''' página seguinte, sem repetir o pedido, e sai numa página só; o relatório não gera páginas sem fim.
+    ''' </summary>
+    <Fact>
+    Public Sub L32_ItemMaisAltoQueAPaginaNaoPrendeORelatorio()
+        TestDatabase.Execute("ALTER TABLE " & FMarca & "i MODIFY DesItem TEXT NOT NULL")
+        Pedido(1, "Ana Souza", String.Join(vbLf, Enumerable.Range(1, 200)), "Borracha")
+        Dim LRel = Relatorio()
+        Dim LContadas = 0
+        ' Um relatório preso para aqui, em 10 páginas.
+        AddHandler LRel.PrintDocument.PrintPage, Sub(s, e)
+                                                     LContadas += 1
+                                                     e.Cancel = LContadas >= 10
+                                                 End Sub
+        Dim LPaginas = Paginas(LRel)
+        Assert.Equal(3, LContadas)
+        Assert.Equal({"M", "D"}, {LPaginas(0), LPaginas(2)})
+        Assert.DoesNotContain("M", LPaginas(1))
+    End Sub
+
     <Fact>
     Public Sub L32_ImprimeDoPreview()
         Dim LToken = NomeUnico()

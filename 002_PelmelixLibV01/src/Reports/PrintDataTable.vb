@@ -266,8 +266,8 @@ Namespace Reports
 				' The row is measured before it is drawn so its height can be tested against the
 				' space left on the page.
 				DetailHeight = FPrintColumns.SetTextFromRow(CType(FSelectedRows(CInt(FRowIndex)), DataRow), e.Graphics)
-				' A row taller than an empty page is printed anyway, cut at the foot, so the
-				' report still moves on.
+				' A row taller than an empty page prints there anyway, as much as the page holds,
+				' so the report still moves on.
 				If FPrintPage.IsPrintable(DetailHeight) OrElse FPrintPage.YPos = FirstRowYPos Then
 					If ImproveView Then
 						' FBrush keeps its value across rows and pages, so shading goes on

@@ -16,6 +16,7 @@ Public Class PrintMasterDetail
 #Region "Variables"
 	Private FRowIndexMaster As Long = 0
 	Private FRowIndexDetail As Long = 0
+	Private FMasterPrinted As Boolean = False
 	Private FDataTableMaster As DataTable = Nothing
 	Private FDataTableDetail As DataTable = Nothing
 	Private FPrintColumnsMaster As New PrintColumns
@@ -288,6 +289,7 @@ Public Class PrintMasterDetail
 		' The detail filter and sort apply to the rows already fetched, not to the query.
 		FSelectedRowsDetail = FDataTableDetail.Select(FFilterDetail, FSortDetail)
 		FRowIndexDetail = 0
+		FMasterPrinted = False
 	End Sub
 #End Region
 
@@ -324,6 +326,7 @@ Public Class PrintMasterDetail
 		End If
 		FPrintControls.NewPage(e)
 		PrintHeader(e)
+		Dim FirstLineYPos As Single = FPrintControls.YPos
 		While Not FPrintControls.EndOfPage(e) AndAlso Not Me.EndOfMaster
 			If BrokePage Then
 				Exit While
@@ -334,21 +337,23 @@ Public Class PrintMasterDetail
 					InitDetail()
 				End If
 				' The master row is measured first; if it does not fit, the page ends and the same
-				' master is tried again on the next page.
+				' master is tried again on the next page. A row taller than an empty page, master
+				' or detail, prints there anyway, as much as the page holds.
 				If FPrintControls.IsPrintable( _
 				FPrintColumnsMaster.SetTextFromRow( _
 					FSelectedRowsMaster(FRowIndexMaster), _
-					e.Graphics), e) Then
-					' The master line prints only before its first detail row, so a master whose
-					' details carry over is not repeated on the next page.
-					If FRowIndexDetail = 0 Then
+					e.Graphics), e) OrElse FPrintControls.YPos = FirstLineYPos Then
+					' The master line prints only once, before its first detail row, so a master
+					' whose details carry over is not repeated on the next page.
+					If Not FMasterPrinted Then
 						PrintMaster(e)
+						FMasterPrinted = True
 					End If
 					While Not FPrintControls.EndOfPage(e) AndAlso Not EndOfDetail()
 						If FPrintControls.IsPrintable( _
 						FPrintColumnsDetail.SetTextFromRow( _
 							FSelectedRowsDetail(FRowIndexDetail), _
-							e.Graphics), e) Then
+							e.Graphics), e) OrElse FPrintControls.YPos = FirstLineYPos Then
 							PrintDetail(e)
 							FRowIndexDetail += 1
 						Else
