@@ -56,6 +56,20 @@ Public Class ReportsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' L36: o botão imprimir, clicado antes que o preview tenha páginas (logo ao abrir), não faz
+    ''' nada e não dá erro; o preview segue e mostra as 3 páginas.
+    ''' </summary>
+    <Fact>
+    Public Sub L36_ImprimirAntesDasPaginasNaoFazNada()
+        Using LDoc = DocumentoDeTresPaginas(), LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
+            LDialogo.Show()
+            ClicarNaBarra(LDialogo, "Imprimir")
+            Assert.Equal({1, 2, 3}, ImagensDoPreview(LDialogo).Select(Function(i) Marca(i, 1)))
+            LDialogo.Close()
+        End Using
+    End Sub
+
     ''' <summary>Preenche o diálogo de impressão como o usuário: cópias, páginas de/até, OK.</summary>
     Private Sub PreencherPrintDialog(ADialogo As Form, ACopias As Integer, ADe As Integer, AAte As Integer)
         Dim LCampos = Controles(ADialogo).ToList()

@@ -57,6 +57,12 @@ Public Class PrintPreviewDialogPlus
         FInnerDocument = New Printing.PrintDocument
         AddHandler FInnerDocument.PrintPage, AddressOf InnerDocumentPrintPage
         AddHandler FInnerDocument.BeginPrint, AddressOf InnerDocumentBeginPrint
+        ' Orientation is chosen per page from the image shape, so a wider-than-tall page prints
+        ' landscape. It is set before the page starts: set in PrintPage it comes too late.
+        AddHandler FInnerDocument.QueryPageSettings, Sub(a, b)
+                                                         Dim VImg As Image = GetPageImage(FInnerDocumentPageNumber)
+                                                         b.PageSettings.Landscape = VImg.Width > VImg.Height
+                                                     End Sub
         ' Raised so the page counter can reach pages beyond its default maximum.
         DirectCast(FPageCounterField.GetValue(Me), NumericUpDown).Maximum = 9999
         If FToolbarField Is Nothing Then
@@ -239,7 +245,7 @@ Public Class PrintPreviewDialogPlus
 
     Private Function NumberOfPages() As Integer
         Dim VPages As Printing.PreviewPageInfo() = FPageInfoField.GetValue(PrintPreviewControl)
-        Return VPages.Length
+        Return If(VPages?.Length, 0)
     End Function
 
     Private Sub InnerDocumentBeginPrint(sender As Object, e As Printing.PrintEventArgs)
@@ -256,9 +262,6 @@ Public Class PrintPreviewDialogPlus
 
         Dim VImg As Image = GetPageImage(FInnerDocumentPageNumber)
 
-        ' Orientation is chosen per page from the image shape, so a wider-than-tall page prints
-        ' landscape.
-        e.PageSettings.Landscape = VImg.Width > VImg.Height
         ' Drawn from a copy: Mono's preview image is still the target of the preview's Graphics, and
         ' once printed, freeing the two later crashes.
         Using VCopy As Image = VImg.Clone()
