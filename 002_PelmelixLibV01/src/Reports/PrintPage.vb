@@ -821,6 +821,7 @@ Public Class PrintUtils
 
         Dim LStringFormat As New StringFormat
         LStringFormat.Alignment = StringAlignment.Far
+        Dim LPrintTools As String = APrintPage.PrintToolsName
 
         If APosition = Nothing Then
             APosition = APrintPage.PrintPageArgs.MarginBounds.Bottom
@@ -844,7 +845,7 @@ Public Class PrintUtils
             'endereço estabelecimento
             .PrintPageArgs.Graphics.DrawString(ADesEndereco, .Font, Brushes.Black, .PrintPageArgs.MarginBounds.Left, APosition + .Font.GetHeight(.PrintPageArgs.Graphics))
 
-            .SetPrintTools("Default")
+            .SetPrintTools(LPrintTools)
         End With
     End Sub
 
