@@ -139,6 +139,7 @@ Namespace Devices.Printer
                 Me.FFileWriter.Close()
                 Me.FOutFile.Close()
                 CloseHandle(FPHandle)
+                Me.FReady = False
             End If
         End Sub
 
