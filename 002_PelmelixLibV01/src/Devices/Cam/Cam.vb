@@ -156,7 +156,9 @@ Namespace Devices.Cam
         Public Sub resetCam()
             ' Does nothing when stopped, so a new rate only takes effect on the next start.
             If FisRunning Then
-                closeCam()
+                ' Only the driver is disconnected: closeCam would also destroy the capture window
+                ' that setCam reconnects to.
+                SendMessage(hHwnd, WM_CAP_DRIVER_DISCONNECT, 0, 0)
                 ' Lets pending window messages run between the disconnect and the reconnect.
                 Application.DoEvents()
                 If (Not setCam()) Then
@@ -258,10 +260,11 @@ Namespace Devices.Cam
                 ' &HCC0020 is SRCCOPY. The float rectangle is rounded to integers. The source
                 ' point is rect.X, rect.Y, while the destination is always 0, 0.
                 BitBlt(dest, 0, 0, rect.Width, rect.Height, origin, rect.X, rect.Y, &HCC0020)
-                copyFrame = bmpNew.Clone()
-                ' Each HDC taken with GetHdc is released before its Graphics is disposed.
+                ' Each HDC taken with GetHdc is released before its Graphics is disposed, and
+                ' before the copy, since the bitmap is locked while its HDC is held.
                 bmpOrig.ReleaseHdc(origin)
                 bmpNewG.ReleaseHdc(dest)
+                copyFrame = bmpNew.Clone()
                 bmpOrig.Dispose()
                 bmpNewG.Dispose()
             Else
