@@ -118,9 +118,9 @@ Namespace Devices.Scanner
 
                             ' Salva o arquivo em disco
                             WiaImgFile.SaveFile(FPathImg)
-                            ' FromFile keeps the file open for the life of the image, so the file
-                            ' at FPathImg stays in use while FImagem holds it.
-                            FImagem = Bitmap.FromFile(FPathImg)
+                            ' Read through memory: FromFile would keep the file open for the life of
+                            ' the image, so a new scan or Clear could not delete it.
+                            FImagem = Bitmap.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(FPathImg)))
                             Return FImagem
                         End If
                     End If
