@@ -201,11 +201,9 @@ Public Property NothingImage() As Image
                         ' Exit For below, so among duplicate values the one added first is used.
                         If imgValue.value = dRow(Me.FCampo) Then
                             lImagemEncontrada = True
-                            ' DrawItemState is a flags value and Select Case matches only exact
-                            ' values. A combined state such as Selected Or Focus falls to Case
-                            ' Else, so the selected brush is used only when the state is exactly
-                            ' Selected or HotLight.
-                            Select Case e.State
+                            ' DrawItemState is a flags value, so any state with Selected, such as
+                            ' Selected Or Focus, is matched as Selected and gets the selected brush.
+                            Select Case If(e.State.HasFlag(DrawItemState.Selected), DrawItemState.Selected, e.State)
                                 Case DrawItemState.Default
                                     If imgValue.Image IsNot Nothing Then
                                         e.Graphics.DrawImage(imgValue.Image, e.Bounds.Left, e.Bounds.Top, FWidthImage, FheightImage)
@@ -244,7 +242,7 @@ Public Property NothingImage() As Image
 
                 End If
                 If Not lImagemEncontrada Then
-                    Select Case e.State
+                    Select Case If(e.State.HasFlag(DrawItemState.Selected), DrawItemState.Selected, e.State)
                         Case DrawItemState.Default
                             If Me.FDefaultImage IsNot Nothing Then
                                 e.Graphics.DrawImage(FDefaultImage, e.Bounds.Left, e.Bounds.Top, FWidthImage, FheightImage)

@@ -262,9 +262,10 @@ Public Class ComboBoxPessoa
             Dim ARowView As DataRowView = DirectCast(FComboBox.Items(e.Index), DataRowView)
             'fundo do combo original   
             e.DrawBackground()
-            ' Each case matches the exact state value. States that combine flags fall to Case Else
+            ' Any state with Selected, such as Selected Or Focus, is drawn with CorDaLetraSelecionada.
+            ' Other states match their exact value, and those that combine flags fall to Case Else
             ' and are drawn with CorDaLetra.
-            Select Case e.State
+            Select Case If(e.State.HasFlag(DrawItemState.Selected), DrawItemState.Selected, e.State)
                 Case DrawItemState.Default
                     e.Graphics.DrawString(DBUtils.ColumnAsString(ARowView.Row, FFieldDisplay), Me.Font, FBrushes, e.Bounds.Left, e.Bounds.Top)
                     If FFieldDiference <> String.Empty Then

@@ -274,7 +274,8 @@ Namespace Controls
 
             Dim TextoColor As Brush = Me.CorDaLetra
 
-            Select Case e.State
+            ' Any state with Selected, such as Selected Or Focus, gets the selected colour.
+            Select Case If(e.State.HasFlag(DrawItemState.Selected), DrawItemState.Selected, e.State)
                 Case DrawItemState.Selected
                     TextoColor = Me.CorDaLetraSelecionada
                 Case DrawItemState.HotLight
