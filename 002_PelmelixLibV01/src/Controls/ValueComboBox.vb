@@ -124,13 +124,14 @@ Namespace Controls
         End Property
 
         ''' <summary>
-        ''' The first match wins, and with no match the selection stays. AValue must not be Nothing.
+        ''' The first match wins, and with no match the selection stays. Nothing selects the item
+        ''' whose value is Nothing, such as the blank entry added by Popula.
         ''' Equals is type-sensitive, so an Integer 5 does not match a Long 5 read from the
         ''' database.
         ''' </summary>
         Public Sub SelectItemByValue(ByVal AValue As Object)
             For i As Integer = 0 To Items.Count - 1
-                If AValue.Equals(Me.ItemValue(i)) Then
+                If Object.Equals(AValue, Me.ItemValue(i)) Then
                     SelectedIndex = i
 
                     Exit For
