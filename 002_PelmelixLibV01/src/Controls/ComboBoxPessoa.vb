@@ -220,9 +220,9 @@ Public Class ComboBoxPessoa
                 AText = FBeginOfText
                 FLoaded = ACarregar.Invoke(AText)
                 ' Filling the bound list can replace the edit text, so the text saved in KeyPress
-                ' is written back after the reload.
+                ' is written back after the reload, with the caret at its end.
                 FComboBox.Text = FBeginOfText
-                FComboBox.Select(3, 0)
+                FComboBox.Select(FComboBox.Text.Length, 0)
             End If
         End If
         RaiseEvent OnComboKeyDown(sender, e)
