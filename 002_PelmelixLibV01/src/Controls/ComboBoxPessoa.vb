@@ -85,8 +85,8 @@ Public Class ComboBoxPessoa
                     Dim AMestreSplit() As String = FFieldJoinMaster.Split(";")
                     Dim ADetailSplit() As String = FFieldJoinDetail.Split(";")
                     ' Pairs are matched by position, so FieldJoinDetail needs at least as many ";"
-                    ' entries as FieldJoinMaster. Otherwise the index fails, the catch swallows
-                    ' it, and the binding below is never set. For example, master "a;b" and detail
+                    ' entries as FieldJoinMaster. Otherwise the index fails and, as when the query
+                    ' below fails, the error goes to the caller. For example, master "a;b" and detail
                     ' "x;y" add "join.x = table.a AND join.y = table.b AND ".
                     For i As Integer = 0 To AMestreSplit.Length - 1
                         FFinalSelectString += FTableJoin + "." + ADetailSplit(i) + " = " + FTable + "." + AMestreSplit(i) + " AND "
@@ -101,6 +101,7 @@ Public Class ComboBoxPessoa
             FComboBox.DisplayMember = FFieldDisplay
             FComboBox.ValueMember = FFieldNid
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Public Sub CarregaPessoaByNid(ANidPessoa As Integer)
