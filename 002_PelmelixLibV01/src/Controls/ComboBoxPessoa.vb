@@ -59,8 +59,9 @@ Public Class ComboBoxPessoa
 #Region " Membros Publicos "
     Public Sub InitializeComboBox()
         Try
-            ' The control is sized to the inner combo before any query runs.
-            Me.Width = FComboBox.Width
+            ' The control is sized to the inner combo, and the button beside it when shown,
+            ' before any query runs.
+            Me.Width = FComboBox.Width + If(FHabilitarBotao, Button.Width + 5, 0)
             Me.Height = FComboBox.Height
             'If the sql isn't default, is this
             If FSelectString <> "" Then

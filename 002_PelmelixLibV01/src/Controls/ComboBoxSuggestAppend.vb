@@ -114,7 +114,7 @@ Public Class ComboBoxSuggestAppend
 
     Public Sub InitializeComboBox()
         Try
-            Width = ComboBox.Width
+            Width = ComboBox.Width + Button.Width + 5
             Height = ComboBox.Height
             If Not String.IsNullOrWhiteSpace(Table) AndAlso Not String.IsNullOrWhiteSpace(FieldDisplay) Then
                 ' Without FieldNid nothing is loaded and the list keeps its previous contents.
