@@ -122,17 +122,15 @@ Public Class ComboBoxSuggestAppend
 
                     'Criando objeto DBQUeryBuilder Com os parâmetros iniciais
                     Dim qb As New DBQueryBuilder(Table)
-                    ' With a column list, Nid and Display are always selected first. Their names
-                    ' are removed from FieldsTable so they are not added twice, and the rest is
-                    ' split on comma, semicolon or pipe.
+                    ' With a column list, Nid and Display are always selected first. FieldsTable is
+                    ' split on comma, semicolon or pipe, and the columns named exactly as Nid or
+                    ' Display are skipped so they are not added twice.
                     If Not FieldsTable.Equals("*") Then
                         qb.AddField(FieldNid)
                         qb.AddField(FieldDisplay)
                         'Removendo o código e o nome da lista dos campos a serem selectados
-                        Dim FieldsTable1 As String = FieldsTable.Replace(FieldNid, String.Empty)
-                        FieldsTable1 = FieldsTable1.Replace(FieldDisplay, String.Empty)
-                        For Each Field As String In FieldsTable1.Split(",;|".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                            qb.AddField(Field)
+                        For Each Field As String In FieldsTable.Split(",;|".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                            If Field.Trim <> FieldNid AndAlso Field.Trim <> FieldDisplay Then qb.AddField(Field)
                         Next
                         If Not String.IsNullOrWhiteSpace(FieldCod) Then qb.AddField(FieldCod)
                     End If
