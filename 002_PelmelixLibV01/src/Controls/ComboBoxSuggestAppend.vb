@@ -171,7 +171,7 @@ Public Class ComboBoxSuggestAppend
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
