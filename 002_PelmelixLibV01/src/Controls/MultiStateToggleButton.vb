@@ -12,9 +12,9 @@ Public Class MultiStateToggleButton
     Private FStateList As New Generic.List(Of ToggleState)
 
     Private Sub UpdateImageIndex()
-        ' A negative index falls back to the first state when any exist, so the getter reports 0
-        ' after -1 was set.
-        If FSelectedIndex > -1 Then
+        ' An index outside the states falls back to the first state when any exist, so the
+        ' getter reports 0 after -1 was set. With no states nothing is shown.
+        If FSelectedIndex > -1 AndAlso FSelectedIndex < FStateList.Count Then
             Me.BackgroundImage = FStateList(FSelectedIndex).Image
             ttpCurrentStatus.SetToolTip(Me, FStateList(FSelectedIndex).Text)
         ElseIf FStateList.Count > 0 Then
