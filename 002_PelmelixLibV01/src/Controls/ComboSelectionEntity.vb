@@ -28,11 +28,10 @@ Public Class ComboSelectionEntity
         lblPesquisa.Top = 47
         lblPesquisa.Left = ComboEdit.Left
 
-        ' This uses the label's width from before the next line resizes it, so the box tracks the
-        ' previous layout.
-        ComboEdit.Width = lblPesquisa.Width / 2
         ' For a width of 584 this gives 233.6, minus half the button panel width, minus 14.
         lblPesquisa.Width = (Me.Width / 5 * 2) - (pnlButtons.Width / 2) - 14
+        ' The box takes half the label's new width.
+        ComboEdit.Width = lblPesquisa.Width / 2
     End Sub
     Public Overridable Sub GetDataRow(ATable As String, AKeyField As String)
         Dim lDao As New DBDao(String.Empty)
