@@ -10,6 +10,10 @@ Partial Class AutoCompleteComboBox
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing Then
+                FSolidBrush.Dispose()
+                FPen.Dispose()
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try
