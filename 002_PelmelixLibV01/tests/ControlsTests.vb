@@ -279,6 +279,14 @@ Public Class ControlsTests
         End Using
     End Function
 
+    ''' <summary>Desenha o item AIndex selecionado e com o foco; diz se há letra clara sobre o destaque.</summary>
+    Private Shared Function LetraClaraSelecionado(ACombo As ComboBox, AIndex As Integer) As Boolean
+        Using LBmp As New Bitmap(120, 16), LG = Graphics.FromImage(LBmp)
+            Protegido(ACombo, "OnDrawItem", New DrawItemEventArgs(LG, ACombo.Font, New Rectangle(0, 0, 120, 16), AIndex, DrawItemState.Selected Or DrawItemState.Focus))
+            Return Enumerable.Range(21, 99).Any(Function(x) Enumerable.Range(0, 16).Any(Function(y) LBmp.GetPixel(x, y).GetBrightness() > 0.9))
+        End Using
+    End Function
+
     <Fact>
     Public Sub ComboBoxImage_ImagemDeCadaValorPadraoENulo()
         Dim LTabela As New DataTable
@@ -296,6 +304,9 @@ Public Class ControlsTests
         Assert.Equal(Tuple.Create(Color.FromArgb(255, 0, 0), True), DesenharItem(LCombo, 0))
         Assert.Equal(Tuple.Create(Color.FromArgb(0, 0, 255), True), DesenharItem(LCombo, 1))
         Assert.Equal(Tuple.Create(Color.FromArgb(0, 255, 0), True), DesenharItem(LCombo, 2))
+        ' Selecionado com o foco: a letra selecionada (branca) sobre o destaque, com imagem própria ou padrão
+        Assert.True(LetraClaraSelecionado(LCombo, 0))
+        Assert.True(LetraClaraSelecionado(LCombo, 1))
 
         ' Sem ImageValues cada valor leva a imagem padrão e o texto; sem DBNullImage o nulo também
         Dim LSemLista As New ComboBoxImage With {.ComparacaoMember = "Id", .DisplayMember = "Nome", .DefaultImage = Quadrado(Color.Blue)}
@@ -335,6 +346,17 @@ Public Class ControlsTests
         LCombo.SelectedItemValue = 99
         Assert.Equal(1, LCombo.SelectedIndex)
         Assert.Equal({1, 2, 3}, Enumerable.Range(0, 3).Select(Function(i) CInt(LCombo.ItemValue(i))))
+
+        ' Nothing (o em branco ou um campo nulo pelo binding) escolhe o item de valor Nothing, se houver
+        LCombo.SelectedItemValue = Nothing
+        Assert.Equal(1, LCombo.SelectedIndex)
+        LCombo.AddItem("", Nothing)
+        LCombo.SelectedItemValue = Nothing
+        Assert.Equal(3, LCombo.SelectedIndex)
+
+        ' Com imagens na lista, o item selecionado com o foco leva a letra selecionada (branca)
+        LCombo.UseImageOnList = True
+        Assert.True(LetraClaraSelecionado(LCombo, 0))
     End Sub
 
     ' ---------------------------------------------------------------- L26
@@ -383,6 +405,13 @@ Public Class ControlsTests
         LBotao.ContextMenuStrip.Items(2).PerformClick()
         Assert.Equal("Blue", LBotao.SelectedValue)
         Assert.Same(LBotao.StateList(2).Image, LBotao.BackgroundImage)
+
+        ' Sem estados, o índice 0 não mostra nada
+        Dim LVazio As New MultiStateToggleButton
+        Mostrar(FForm, LVazio)
+        LVazio.SelectedIndex = 0
+        Assert.Null(LVazio.SelectedValue)
+        Assert.Null(LVazio.BackgroundImage)
     End Sub
 
     ' ---------------------------------------------------------------- L28

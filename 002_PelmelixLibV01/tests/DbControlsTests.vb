@@ -97,12 +97,15 @@ Public Class DbControlsTests
     <Theory>
     <InlineData("*")>
     <InlineData("NomCor;NidCor|SigCor")>
+    <InlineData("NidCor,NomCor,SigCor,NomCorCurto")>
     Public Sub L22_SuggestAppend_ListaComCodigoEGravaODigitado(ACampos As String)
         TestDatabase.Execute("INSERT INTO tsequence (NomSequence, ValSequence) VALUES (@p0, 41)", FTabela)
+        TestDatabase.Execute("ALTER TABLE " & FTabela & " ADD NomCorCurto VARCHAR(10) NULL")
         Dim LCombo As New ComboBoxSuggestAppend With {.Table = FTabela, .FieldNid = "NidCor", .FieldDisplay = "NomCor", .FieldCod = "CodCor", .FieldsTable = ACampos,
                                                        .FieldOrder = "NomCor", .Filter = New DBFilter("NomCor", "Azul", CompareOperator.Different)}
         Mostrar(FForm, LCombo)
         LCombo.InitializeComboBox()
+        Dim LLargura = LCombo.Width
         Assert.Equal({"", "Amarelo", "Verde", "Vermelho", "Violeta"}, Textos(LCombo.ComboBox))
         Assert.Equal(-1, LCombo.SelectedIndex)
 
@@ -119,6 +122,11 @@ Public Class DbControlsTests
         Assert.Equal(LNid, CInt(TestDatabase.Scalar("SELECT ValSequence FROM tsequence WHERE NomSequence = @p0", FTabela)))
         Assert.Equal(42, LNid)
         Assert.Equal("Cinza|000042", TestDatabase.Scalar("SELECT CONCAT(NomCor, '|', CodCor) FROM " & FTabela & " WHERE NidCor = @p0", LNid))
+
+        ' Recarregada, a lista traz o novo item e o controle mantém a largura
+        LCombo.InitializeComboBox()
+        Assert.Contains("Cinza", Textos(LCombo.ComboBox))
+        Assert.Equal(LLargura, LCombo.Width)
     End Sub
 
     ' ---------------------------------------------------------------- L23
@@ -175,12 +183,18 @@ Public Class DbControlsTests
     <Fact>
     Public Sub L23_ComboBoxPessoa_BuscaOTextoDigitadoComATeclaFinal()
         NovasPessoas("Joana", "Jonas", "Júlia")
-        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
+        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .HabilitarInsertButton = True}
         Mostrar(FForm, LPessoa)
         LPessoa.InitializeComboBox()
+        Dim LLargura = LPessoa.Width
+        LPessoa.InitializeComboBox()
+        Assert.Equal(LLargura, LPessoa.Width)
 
         Teclar(LPessoa.ComboBox, FMarca & " Jo")
         Assert.Equal({FMarca & " Joana", FMarca & " Jonas"}, Textos(LPessoa.ComboBox))
+        ' Depois da busca, as letras seguintes vão para o fim do texto
+        Teclar(LPessoa.ComboBox, "na")
+        Assert.Equal(FMarca & " Jona", LPessoa.Texto)
     End Sub
 
     ''' <summary>Desenha o item AIndex da lista num bitmap do tamanho do item; diz se há tinta nas colunas AXs.</summary>
@@ -209,6 +223,10 @@ Public Class DbControlsTests
         Assert.True(TintaNoItem(LPessoa.ComboBox, 0, LDireita))
         Assert.False(TintaNoItem(LPessoa.ComboBox, 1, LDireita))
         Assert.True(TintaNoItem(LPessoa.ComboBox, 1, Enumerable.Range(0, 60)))
+
+        ' Listas de junção desiguais: o erro chega a quem inicializa
+        Dim LDesigual As New ComboBoxPessoa With {.TableJoin = "i7d_" & FMarca, .FieldJoinMaster = "NidPessoa;NomPessoa", .FieldJoinDetail = "NidDocPessoa"}
+        Assert.Throws(Of IndexOutOfRangeException)(Sub() LDesigual.InitializeComboBox())
     End Sub
 
     ' ---------------------------------------------------------------- L25
