@@ -59,8 +59,9 @@ Public Class ComboBoxPessoa
 #Region " Membros Publicos "
     Public Sub InitializeComboBox()
         Try
-            ' The control is sized to the inner combo before any query runs.
-            Me.Width = FComboBox.Width
+            ' The control is sized to the inner combo, and the button beside it when shown,
+            ' before any query runs.
+            Me.Width = FComboBox.Width + If(FHabilitarBotao, Button.Width + 5, 0)
             Me.Height = FComboBox.Height
             'If the sql isn't default, is this
             If FSelectString <> "" Then
@@ -85,8 +86,8 @@ Public Class ComboBoxPessoa
                     Dim AMestreSplit() As String = FFieldJoinMaster.Split(";")
                     Dim ADetailSplit() As String = FFieldJoinDetail.Split(";")
                     ' Pairs are matched by position, so FieldJoinDetail needs at least as many ";"
-                    ' entries as FieldJoinMaster. Otherwise the index fails, the catch swallows
-                    ' it, and the binding below is never set. For example, master "a;b" and detail
+                    ' entries as FieldJoinMaster. Otherwise the index fails and, as when the query
+                    ' below fails, the error goes to the caller. For example, master "a;b" and detail
                     ' "x;y" add "join.x = table.a AND join.y = table.b AND ".
                     For i As Integer = 0 To AMestreSplit.Length - 1
                         FFinalSelectString += FTableJoin + "." + ADetailSplit(i) + " = " + FTable + "." + AMestreSplit(i) + " AND "
@@ -101,6 +102,7 @@ Public Class ComboBoxPessoa
             FComboBox.DisplayMember = FFieldDisplay
             FComboBox.ValueMember = FFieldNid
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Public Sub CarregaPessoaByNid(ANidPessoa As Integer)
@@ -220,9 +222,9 @@ Public Class ComboBoxPessoa
                 AText = FBeginOfText
                 FLoaded = ACarregar.Invoke(AText)
                 ' Filling the bound list can replace the edit text, so the text saved in KeyPress
-                ' is written back after the reload.
+                ' is written back after the reload, with the caret at its end.
                 FComboBox.Text = FBeginOfText
-                FComboBox.Select(3, 0)
+                FComboBox.Select(FComboBox.Text.Length, 0)
             End If
         End If
         RaiseEvent OnComboKeyDown(sender, e)
@@ -262,9 +264,10 @@ Public Class ComboBoxPessoa
             Dim ARowView As DataRowView = DirectCast(FComboBox.Items(e.Index), DataRowView)
             'fundo do combo original   
             e.DrawBackground()
-            ' Each case matches the exact state value. States that combine flags fall to Case Else
+            ' Any state with Selected, such as Selected Or Focus, is drawn with CorDaLetraSelecionada.
+            ' Other states match their exact value, and those that combine flags fall to Case Else
             ' and are drawn with CorDaLetra.
-            Select Case e.State
+            Select Case If(e.State.HasFlag(DrawItemState.Selected), DrawItemState.Selected, e.State)
                 Case DrawItemState.Default
                     e.Graphics.DrawString(DBUtils.ColumnAsString(ARowView.Row, FFieldDisplay), Me.Font, FBrushes, e.Bounds.Left, e.Bounds.Top)
                     If FFieldDiference <> String.Empty Then
