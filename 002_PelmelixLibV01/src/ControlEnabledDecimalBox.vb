@@ -136,9 +136,10 @@ Public Class ControlEnabledDecimalBox
     End Sub
     Private Sub TextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox.KeyPress
         If TextBox.ReadOnly Then Exit Sub
-        ' Only digits, backspace (8), '-' (45), '+' (43), ',' (44) and '.' (46) get past this
-        ' check; any other key is swallowed.
+        ' Only digits, backspace (8), Ctrl+C (3), Ctrl+X (24), Ctrl+Z (26), '-' (45), '+' (43),
+        ' ',' (44) and '.' (46) get past this check; any other key is swallowed.
         If Char.IsDigit(e.KeyChar) Or Asc(e.KeyChar) = 8 Or _
+                                   Asc(e.KeyChar) = 3 Or Asc(e.KeyChar) = 24 Or Asc(e.KeyChar) = 26 Or _
                                    Asc(e.KeyChar) = 45 Or _
                                    Asc(e.KeyChar) = 43 Or _
                                    Asc(e.KeyChar) = 44 Or _
@@ -178,13 +179,13 @@ Public Class ControlEnabledDecimalBox
             End If
             'Não vai permitir a digitação de mais dígitos após a vírgula do que o número de casas decimais
             If Char.IsDigit(e.KeyChar) Then
-                ' A digit is blocked only when the fraction is already full and the caret is
-                ' inside it. For example, with CasasDecimais 2 and "12,34", the caret at 3 or
-                ' later blocks the digit, while the caret at 0 still lets digits go into the
-                ' integer part.
+                ' A digit is blocked only when the fraction is already full and the caret, with
+                ' nothing selected, is inside it. For example, with CasasDecimais 2 and "12,34",
+                ' the caret at 3 or later blocks the digit, while the caret at 0 still lets digits
+                ' go into the integer part. A selected digit is replaced.
                 Dim Lista As String() = Split(TextBox.Text, ",")
                 If Lista.Length = 2 Then
-                    If Lista(1).Length = CasasDecimais And TextBox.SelectionStart >= TextBox.Text.Length - CasasDecimais Then
+                    If Lista(1).Length = CasasDecimais And TextBox.SelectionLength = 0 And TextBox.SelectionStart >= TextBox.Text.Length - CasasDecimais Then
                         e.Handled = True
                     End If
                 End If
@@ -202,8 +203,9 @@ Public Class ControlEnabledDecimalBox
         If TextBox.ReadOnly Then Exit Sub
         ' Keeps the caret from resting in front of the minus sign. The sign is put back at the
         ' start and the caret moved one place right, so digits cannot be typed before it. The
-        ' position is saved first because assigning Text resets the caret.
-        If TextBox.Text.Contains("-") And TextBox.SelectionStart = 0 Then
+        ' position is saved first because assigning Text resets the caret. A selection from the
+        ' start is left alone, so typing still replaces it.
+        If TextBox.Text.Contains("-") And TextBox.SelectionStart = 0 And TextBox.SelectionLength = 0 Then
             Dim PosicaoAtualCursor As Integer = TextBox.SelectionStart
             Dim PosicaoSinalMenos As Integer = TextBox.Text.IndexOf("-")
             TextBox.Text = TextBox.Text.Remove(PosicaoSinalMenos, 1)

@@ -113,6 +113,10 @@ Public Class ControlsTests
 
         LDec.TextBox.SelectAll()
         Teclar(LDec.TextBox, "1a234,567-")
+        ' Ctrl+C, Ctrl+X e Ctrl+Z chegam como os caracteres 3, 24 e 26 e não são recusados.
+        For Each LCtrl In {3, 24, 26}
+            Mensagem(LDec.TextBox, &H102, LCtrl)
+        Next
         Assert.Equal("-1234,56", LDec.Text)
         Assert.Equal({"a"c, "7"c, "-"c}, LRecusadas)
         Sair()

@@ -81,12 +81,13 @@ Public Class DecimalTextBox
         Set(ByVal value As Decimal)
             ' A value that rounds to zero is shown as a bare "0" without decimal places. For
             ' example, 0.004 with 2 places shows "0".
-            If Math.Round(value, CasasDecimais) = 0 Then
+            If Math.Round(value, CasasDecimais, MidpointRounding.AwayFromZero) = 0 Then
                 TextBox.Text = "0"
             Else
-                ' Any other value is rounded first and then formatted. For example, 1234.567 with
-                ' 2 places becomes 1234.57, which a comma-decimal culture formats as "1.234,57".
-                TextBox.Text = Math.Round(value, CasasDecimais)
+                ' Any other value is rounded first, half away from zero, and then formatted. For
+                ' example, 1234.567 with 2 places becomes 1234.57, which a comma-decimal culture
+                ' formats as "1.234,57".
+                TextBox.Text = Math.Round(value, CasasDecimais, MidpointRounding.AwayFromZero)
                 FormataTexto()
             End If
         End Set
@@ -241,7 +242,10 @@ Public Class DecimalTextBox
             ' Pasted text skips key filtering here and is checked in KeyUp instead.
             If FPaste Then Exit Sub
 
+            ' Characters 3, 24 and 26 come from Ctrl+C, Ctrl+X and Ctrl+Z, and reach the box so
+            ' that it copies, cuts and undoes.
             If Not Char.IsDigit(e.KeyChar) And _
+            Not KeyCode = 3 And Not KeyCode = 24 And Not KeyCode = 26 And _
             Not CharPressed.Equals(DecimalSeparator) And _
             Not CharPressed.Equals(NegativeSign) And _
             Not CharPressed.Equals(PositiveSign) And _
@@ -282,10 +286,11 @@ Public Class DecimalTextBox
                 If Char.IsDigit(e.KeyChar) Then
                     SpltString = Split(Me.TextBox.Text, Me.DecimalSeparator)
                     If SpltString.Length = 2 Then
-                        ' Digits are refused once the fraction is full and the caret is inside it.
-                        ' For example, with "12,34" and 2 places, the cutoff is 5 - 2 = 3, so the
-                        ' caret at 3 or later blocks input while the integer part can still grow.
-                        If SpltString(1).Length = Me.CasasDecimais And _
+                        ' Digits are refused once the fraction is full and the caret, with nothing
+                        ' selected, is inside it. For example, with "12,34" and 2 places, the cutoff
+                        ' is 5 - 2 = 3, so the caret at 3 or later blocks input while the integer
+                        ' part can still grow. A selected digit is replaced.
+                        If SpltString(1).Length = Me.CasasDecimais And Me.TextBox.SelectionLength = 0 And _
                         Me.TextBox.SelectionStart >= Me.TextBox.Text.Length - Me.CasasDecimais Then
                             e.Handled = True
                         End If
@@ -303,10 +308,10 @@ Public Class DecimalTextBox
         Dim selstart As Integer = 0
         Dim pos As Integer = 0
 
-        ' With the caret at 0, the sign is moved back to index 0 and the caret is placed after it,
-        ' so nothing stays in front of the sign.
+        ' With the caret at 0 and nothing selected, the sign is moved back to index 0 and the caret
+        ' is placed after it, so nothing stays in front of the sign.
         If Me.TextBox.Text.Contains(Me.NegativeSign) And _
-            Me.TextBox.SelectionStart = 0 Then
+            Me.TextBox.SelectionStart = 0 And Me.TextBox.SelectionLength = 0 Then
             selstart = Me.TextBox.SelectionStart
             pos = Me.TextBox.Text.IndexOf(Me.NegativeSign)
 
