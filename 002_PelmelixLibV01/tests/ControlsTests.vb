@@ -175,6 +175,20 @@ Public Class ControlsTests
         LDoc.MaskedBox.SelectAll()
         LDoc.Copy()
         Assert.Equal("12345678000195", Clipboard.GetText())
+        LDoc.MaskedBox.Select(0, 6)
+        LDoc.Copy()
+        Assert.Equal("12345", Clipboard.GetText())
+
+        ' No campo, Ctrl+C e Ctrl+X levam só os dígitos selecionados; os outros ficam.
+        LDoc.MaskedBox.Focus()
+        Application.DoEvents()
+        LDoc.MaskedBox.Select(2, 3)
+        Tecla(LDoc.MaskedBox, Keys.Control Or Keys.C)
+        Assert.Equal("345", Clipboard.GetText())
+        LDoc.MaskedBox.Select(0, 2)
+        Tecla(LDoc.MaskedBox, Keys.Control Or Keys.X)
+        Assert.Equal("12", Clipboard.GetText())
+        Assert.Equal("345678000195", LDoc.Text)
     End Sub
 
     ' ---------------------------------------------------------------- L17

@@ -97,13 +97,13 @@ Public Class DocTextBox
                 FPaste = True
             End If
             If e.KeyCode = Keys.X Then
-                ' The box keeps Text without prompt or literals, so cut and copy place only the
-                ' digits on the clipboard.
-                Clipboard.SetDataObject(MaskedBox.Text)
-                MaskedBox.Text = ""
+                ' Cut and copy place only the selected digits on the clipboard, without the mask's
+                ' literals.
+                Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
+                MaskedBox.SelectedText = ""
             End If
             If e.KeyCode = Keys.C Then
-                Clipboard.SetDataObject(MaskedBox.Text)
+                Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
             End If
         Else
             FPaste = False
@@ -166,8 +166,8 @@ Public Class DocTextBox
     End Sub
 
     Sub Copy()
-        ' As Ctrl+C above: the digits, also where MaskedTextBox.Copy ignores CutCopyMaskFormat (Mono).
-        Clipboard.SetDataObject(MaskedBox.Text)
+        ' As Ctrl+C above: the selected digits, also where MaskedTextBox.Copy ignores CutCopyMaskFormat (Mono).
+        Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
     End Sub
 
     Private Sub ClearMask()
