@@ -430,6 +430,15 @@ Public Class ControlsTests
         ClicarCaixa(LArvore, LPai)
         Assert.Equal({False, False, False}, {LFilho1.Checked, LNeto.Checked, LPai.Checked})
         Assert.Equal(CheckBoxState.Unchecked, LNeto.Estado)
+
+        ' A barra de espaço no nó selecionado também espalha, e o clique seguinte o desmarca.
+        LArvore.Focus()
+        LArvore.SelectedNode = LFilho1
+        Tecla(LArvore, Keys.Space)
+        Assert.Equal({CheckBoxState.Checked, CheckBoxState.Indeterminate}, {LFilho1.Estado, LPai.Estado})
+        ClicarCaixa(LArvore, LFilho1)
+        Assert.Equal({False, False}, {LFilho1.Checked, LPai.Checked})
+        Assert.Equal(CheckBoxState.Unchecked, LFilho1.Estado)
     End Sub
 
     <Fact>

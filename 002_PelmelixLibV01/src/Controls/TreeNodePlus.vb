@@ -125,8 +125,8 @@ Namespace Controls
         End Sub
 
         ''' <summary>
-        ''' A click on the box does not change Estado, so it still holds the state from before the
-        ''' click.
+        ''' A click or key on the box does not change Estado, so it still holds the state from before
+        ''' the click.
         ''' </summary>
         Public Sub MudarEstado()
             MudarEstado(Estado)

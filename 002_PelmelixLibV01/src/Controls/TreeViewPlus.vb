@@ -31,10 +31,10 @@ Namespace Controls
             MyBase.OnAfterCheck(e)
 
             If UsarTresEstados Then
-                ' Only mouse clicks propagate. Checked changes made in code arrive as
-                ' TreeViewAction.Unknown, so the propagation does not re-enter itself.
+                ' Only the user's clicks and keys propagate. Checked changes made in code arrive
+                ' as TreeViewAction.Unknown, so the propagation does not re-enter itself.
                 Select Case e.Action
-                    Case TreeViewAction.ByMouse
+                    Case TreeViewAction.ByMouse, TreeViewAction.ByKeyboard
                         If TypeOf e.Node Is TreeNodePlus Then
                             DirectCast(e.Node, TreeNodePlus).MudarEstado()
                         End If
