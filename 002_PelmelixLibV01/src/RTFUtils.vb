@@ -6,11 +6,11 @@ Public Class RTFUtils
     Private Shared FAtualizando As Boolean
 
     Public Shared Sub Novo(ARichTextBox As PrintRichTextBox)
-        ' The save prompt appears only when there is text. With either answer the box is cleared
-        ' afterwards.
+        ' The save prompt appears only when there is text. After No, or after a save, the box is
+        ' cleared; a save that is cancelled or fails keeps the text.
         If ARichTextBox.Text <> "" Then
             If MessageBox.Show("Deseja salvar o arquivo?", "Salvar Arquivo", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-                Salvar(ARichTextBox)
+                If Not Salvar(ARichTextBox) Then Exit Sub
             End If
         End If
         ARichTextBox.Clear()
@@ -31,19 +31,24 @@ Public Class RTFUtils
         End If
     End Sub
 
-    Public Shared Sub Salvar(ARichTextBox As PrintRichTextBox)
+    ''' <summary>
+    ''' True when the file was written; False when the dialog was cancelled or the save failed.
+    ''' </summary>
+    Public Shared Function Salvar(ARichTextBox As PrintRichTextBox) As Boolean
         Try
             Dim Dialog As New SaveFileDialog
             If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 ' SaveFile with only a path writes RTF, whatever extension the user typed.
                 ' Cancelling the dialog saves nothing.
                 ARichTextBox.SaveFile(Dialog.FileName)
+                Return True
             End If
         Catch ex As Exception
             ' The exception text is dropped here, and the user sees only a generic message.
             MsgBox("Erro ao salvar o arquivo", MsgBoxStyle.Critical, "Erro ao salvar")
         End Try
-    End Sub
+        Return False
+    End Function
 
     Public Shared Sub Copiar(ARichTextBox As PrintRichTextBox)
         ' With no selection, nothing is copied and the clipboard keeps its previous content.

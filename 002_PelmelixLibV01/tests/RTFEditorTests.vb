@@ -260,6 +260,29 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
+    ''' L37/L38: no Novo o usuário quer salvar, mas cancela o diálogo de arquivo: o texto fica.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub L37_L38_NovoNaoLimpaQuandoOSalvarECancelado(AUtils As Boolean)
+        Digitar(FCaixa, "Não salvo")
+        Dim LRespostas As New Queue(Of String())({New String() {"Salvar Arquivo", "Yes"}, New String() {"Save As", "Cancel"}})
+        Using LTimer As New Timer With {.Interval = 100}
+            AddHandler LTimer.Tick, Sub()
+                                        Dim LDialogo = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso LRespostas.Count > 0 AndAlso f.Text = LRespostas.Peek()(0))
+                                        If LDialogo Is Nothing Then Return
+                                        Dim LBotao = LRespostas.Dequeue()(1)
+                                        Controles(LDialogo).OfType(Of Button)().Single(Function(b) b.Text = LBotao).PerformClick()
+                                    End Sub
+            LTimer.Start()
+            If AUtils Then RTFUtils.Novo(FCaixa) Else ClicarItem("btnNew")
+        End Using
+        Assert.Empty(LRespostas)
+        Assert.Equal("Não salvo", FCaixa.Text)
+    End Sub
+
+    ''' <summary>
     ''' L37: um texto de 60 linhas em 14 pontos, com título centrado e linha final à direita: o
     ''' preview o divide em páginas, e o que se imprime delas traz cada linha uma vez, em ordem,
     ''' com o alinhamento de cada parágrafo.

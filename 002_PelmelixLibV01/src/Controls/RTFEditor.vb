@@ -165,11 +165,11 @@ Public Class RTFEditor
 
 
     Private Sub btnNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNew.Click
-        ' The save prompt appears only when there is text. The document is cleared afterwards
-        ' whatever the answer or the save dialog result.
+        ' The save prompt appears only when there is text. After No, or after a save, the document
+        ' is cleared; a save that is cancelled or fails keeps it.
         If RichTextBox.Text <> "" Then
             If MessageBox.Show("Deseja salvar o arquivo?", "Salvar Arquivo", MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                Me.btnSave_Click(sender, e)
+                If Not Me.btnSave_Click(sender, e) Then Exit Sub
             End If
         End If
         RichTextBox.Clear()
@@ -188,16 +188,21 @@ Public Class RTFEditor
         End If
     End Sub
 
-    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
+    ''' <summary>
+    ''' True when the file was written.
+    ''' </summary>
+    Private Function btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) As Boolean Handles btnSave.Click
         Try
             If SaveFileDialog.ShowDialog = DialogResult.OK Then
                 ' Always writes RTF, whatever extension was chosen.
                 RichTextBox.SaveFile(SaveFileDialog.FileName)
+                Return True
             End If
         Catch ex As Exception
             MsgBox("Erro ao salvar o arquivo", MsgBoxStyle.Critical, "Erro ao salvar")
         End Try
-    End Sub
+        Return False
+    End Function
 
     Private Sub btnCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCopy.Click
         ' Copies only when something is selected, so the clipboard is left unchanged otherwise.
