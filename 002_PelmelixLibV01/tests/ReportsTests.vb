@@ -341,6 +341,18 @@ Public Class ReportsTests
             LEntidade.ConfigBreakLevelsWithTotal(LNiveis, LTotal)
             Assert.Equal({"Total", "Cidade", "Vendedor"}, LNiveis.Select(Function(n) n.LevelName))
             Assert.Same(LTotal, LNiveis(0).Total)
+            ' Tirado um nível do meio, os links abaixo sobem e o novo vem depois do último.
+            LEntidade.RemoveOutputBreakNode("Cidade")
+            LEntidade.AddOutputBreakNode(New OutputBreakNode("Cliente", "Cliente", "Cliente", "Por cliente", Nothing))
+            Dim LLinks = Controles(LEntidade).OfType(Of LinkLabel)().OrderBy(Function(l) l.Top).ToList()
+            Assert.Equal({"Estado", "Vendedor", "Produto", "Cliente"}, LLinks.Select(Function(l) l.Name))
+            Assert.Equal({22, 22, 22}, LLinks.Skip(1).Select(Function(l, i) l.Top - LLinks(i).Top))
+            ' Limpos os níveis, não sobra link que os ponha de volta na cadeia.
+            LEntidade.ClearOutputBreakNodes()
+            For Each LLink In Controles(LEntidade).OfType(Of LinkLabel)().ToList()
+                ClicarComOMouse(LLink, 5, LLink.Height \ 2)
+            Next
+            Assert.Equal("", LEntidade.GetOrderBy())
         End Using
     End Sub
 

@@ -111,6 +111,10 @@ Public Class OutputBreakNodeEntity
     End Function
     Public Sub ClearOutputBreakNodes()
         If Me.OutputBreakNodes.Count > 0 Then
+            ' The link labels go with their nodes, so none is left to click.
+            For Each ANodeName As String In Me.OutputBreakNodes.Keys
+                Me.RemoveLinkLabel(ANodeName)
+            Next
             Me.OutputBreakNodes.Clear()
             Me.TreeView.Nodes.Clear()
         End If
@@ -160,7 +164,12 @@ Public Class OutputBreakNodeEntity
     End Sub
     Private Sub RemoveLinkLabel(ByVal ALabelName As String)
         Dim ATreeNodeArray() As TreeNode = Nothing
+        Dim ALabelTop As Integer = Me.grpFiltros.Controls(ALabelName).Top
         Me.grpFiltros.Controls.RemoveByKey(ALabelName)
+        ' The labels below the removed one move up, so the next label goes below the last one.
+        For Each AControl As Control In Me.grpFiltros.Controls
+            If AControl.Top > ALabelTop Then AControl.Top -= 22
+        Next
         Me.FLabelTop -= 22
         ATreeNodeArray = Me.TreeView.Nodes.Find(ALabelName, True)
         If ATreeNodeArray.Length > 0 Then
@@ -224,7 +233,8 @@ Public Class OutputBreakNodeEntity
         End If
     End Sub
     ''' <summary>
-    ''' Unlike ClearOutputBreakNodes, this also removes the link labels and resets their position.
+    ''' Unlike ClearOutputBreakNodes, this empties the whole group box and places the next link
+    ''' label again from its top.
     ''' </summary>
     Public Sub Clear()
         Me.FLabelTop = 0
