@@ -71,8 +71,9 @@ Namespace Controls
                     Return
                 End If
 
-                ' Muda a posição do ProgressBar e gera Evento de mudança de progresso
-                FBackgroundTaskDialog.ProgressBar.Value = value
+                ' Muda a posição do ProgressBar e gera Evento de mudança de progresso. The work
+                ' handler sets this from its own thread, so the bar is changed on the dialog's.
+                FBackgroundTaskDialog.Invoke(Sub() FBackgroundTaskDialog.ProgressBar.Value = value)
                 ' No UserState is passed, so the default handler takes the plain percentage
                 ' branch.
                 FBackgroundWorker.ReportProgress(value)

@@ -101,8 +101,8 @@ Public Class ProgressBarDialog
         InitializeComponent()
 
         Me.Processando = True
-        lblTitle.Text = "Processando: " & ATitle
-        lblSubTitle.Text = "Iniciando..."
+        Me.Title = ATitle
+        Me.SubTitle = "Iniciando..."
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub

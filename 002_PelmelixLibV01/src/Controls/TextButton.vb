@@ -90,9 +90,7 @@ Public Class TextButton
 
         HasError = False
         FButton.TabStop = False
-        ' Control_OnResize later moves the button flush against the text box, which removes this
-        ' 5-pixel gap.
-        FButton.Location = New Point(FTextBox.Size.Width + 5, 0)
+        FButton.Location = New Point(FTextBox.Size.Width, 0)
         FButton.Image = My.Resources.btnPesquisarLupa_peq
 
         AddHandler Me.Resize, AddressOf Me.Control_OnResize
@@ -143,7 +141,7 @@ Public Class TextButton
     End Sub
 
     Public Overloads Function Focus() As Boolean
-        FTextBox.Focus()
+        Return FTextBox.Focus()
     End Function
 
 End Class
