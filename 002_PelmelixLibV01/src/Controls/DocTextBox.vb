@@ -97,13 +97,12 @@ Public Class DocTextBox
                 FPaste = True
             End If
             If e.KeyCode = Keys.X Then
-                ' Cut and copy place only the selected digits on the clipboard, without the mask's
-                ' literals.
-                Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
+                ' Cut and copy place only the selected digits on the clipboard (Copy below).
+                Copy()
                 MaskedBox.SelectedText = ""
             End If
             If e.KeyCode = Keys.C Then
-                Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
+                Copy()
             End If
         Else
             FPaste = False
@@ -166,7 +165,8 @@ Public Class DocTextBox
     End Sub
 
     Sub Copy()
-        ' As Ctrl+C above: the selected digits, also where MaskedTextBox.Copy ignores CutCopyMaskFormat (Mono).
+        ' The selected digits without the mask's literals, also where MaskedTextBox.Copy ignores
+        ' CutCopyMaskFormat (Mono).
         Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
     End Sub
 
