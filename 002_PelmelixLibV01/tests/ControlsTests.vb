@@ -113,6 +113,10 @@ Public Class ControlsTests
 
         LDec.TextBox.SelectAll()
         Teclar(LDec.TextBox, "1a234,567-")
+        ' Ctrl+C, Ctrl+X e Ctrl+Z chegam como os caracteres 3, 24 e 26 e não são recusados.
+        For Each LCtrl In {3, 24, 26}
+            Mensagem(LDec.TextBox, &H102, LCtrl)
+        Next
         Assert.Equal("-1234,56", LDec.Text)
         Assert.Equal({"a"c, "7"c, "-"c}, LRecusadas)
         Sair()
@@ -171,6 +175,20 @@ Public Class ControlsTests
         LDoc.MaskedBox.SelectAll()
         LDoc.Copy()
         Assert.Equal("12345678000195", Clipboard.GetText())
+        LDoc.MaskedBox.Select(0, 6)
+        LDoc.Copy()
+        Assert.Equal("12345", Clipboard.GetText())
+
+        ' No campo, Ctrl+C e Ctrl+X levam só os dígitos selecionados; os outros ficam.
+        LDoc.MaskedBox.Focus()
+        Application.DoEvents()
+        LDoc.MaskedBox.Select(2, 3)
+        Tecla(LDoc.MaskedBox, Keys.Control Or Keys.C)
+        Assert.Equal("345", Clipboard.GetText())
+        LDoc.MaskedBox.Select(0, 2)
+        Tecla(LDoc.MaskedBox, Keys.Control Or Keys.X)
+        Assert.Equal("12", Clipboard.GetText())
+        Assert.Equal("345678000195", LDoc.Text)
     End Sub
 
     ' ---------------------------------------------------------------- L17
@@ -441,6 +459,15 @@ Public Class ControlsTests
         ClicarCaixa(LArvore, LPai)
         Assert.Equal({False, False, False}, {LFilho1.Checked, LNeto.Checked, LPai.Checked})
         Assert.Equal(CheckBoxState.Unchecked, LNeto.Estado)
+
+        ' A barra de espaço no nó selecionado também espalha, e o clique seguinte o desmarca.
+        LArvore.Focus()
+        LArvore.SelectedNode = LFilho1
+        Tecla(LArvore, Keys.Space)
+        Assert.Equal({CheckBoxState.Checked, CheckBoxState.Indeterminate}, {LFilho1.Estado, LPai.Estado})
+        ClicarCaixa(LArvore, LFilho1)
+        Assert.Equal({False, False}, {LFilho1.Checked, LPai.Checked})
+        Assert.Equal(CheckBoxState.Unchecked, LFilho1.Estado)
     End Sub
 
     <Fact>

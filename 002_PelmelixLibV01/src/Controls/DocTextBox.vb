@@ -97,13 +97,12 @@ Public Class DocTextBox
                 FPaste = True
             End If
             If e.KeyCode = Keys.X Then
-                ' The box keeps Text without prompt or literals, so cut and copy place only the
-                ' digits on the clipboard.
-                Clipboard.SetDataObject(MaskedBox.Text)
-                MaskedBox.Text = ""
+                ' Cut and copy place only the selected digits on the clipboard (Copy below).
+                Copy()
+                MaskedBox.SelectedText = ""
             End If
             If e.KeyCode = Keys.C Then
-                Clipboard.SetDataObject(MaskedBox.Text)
+                Copy()
             End If
         Else
             FPaste = False
@@ -166,8 +165,9 @@ Public Class DocTextBox
     End Sub
 
     Sub Copy()
-        ' As Ctrl+C above: the digits, also where MaskedTextBox.Copy ignores CutCopyMaskFormat (Mono).
-        Clipboard.SetDataObject(MaskedBox.Text)
+        ' The selected digits without the mask's literals, also where MaskedTextBox.Copy ignores
+        ' CutCopyMaskFormat (Mono).
+        Clipboard.SetDataObject(New String(MaskedBox.SelectedText.Where(AddressOf Char.IsDigit).ToArray()))
     End Sub
 
     Private Sub ClearMask()
