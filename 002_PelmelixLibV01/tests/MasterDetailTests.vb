@@ -113,14 +113,9 @@ Public Class MasterDetailTests
         TestDatabase.Execute("ALTER TABLE " & FMarca & "i MODIFY DesItem TEXT NOT NULL")
         Pedido(1, "Ana Souza", String.Join(vbLf, Enumerable.Range(1, 200)), "Borracha")
         Dim LRel = Relatorio()
-        Dim LContadas = 0
-        ' Um relatório preso para aqui, em 10 páginas.
-        AddHandler LRel.PrintDocument.PrintPage, Sub(s, e)
-                                                     LContadas += 1
-                                                     e.Cancel = LContadas >= 10
-                                                 End Sub
+        Dim LContadas = ContarPaginasAteDez(LRel.PrintDocument)
         Dim LPaginas = Paginas(LRel)
-        Assert.Equal(3, LContadas)
+        Assert.Equal(3, LContadas())
         Assert.Equal({"M", "D"}, {LPaginas(0), LPaginas(2)})
         Assert.DoesNotContain("M", LPaginas(1))
     End Sub

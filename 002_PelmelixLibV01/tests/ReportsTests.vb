@@ -158,14 +158,9 @@ Public Class ReportsTests
         Dim LRelatorio As New PrintDataTable With {.DataTable = LTabela, .Title = "Observações"}
         LRelatorio.PrintColumns.Add(New PrintColumn("Obs", 300, "Obs"))
         LRelatorio.PrintDocument.PrintController = New PreviewPrintController
-        Dim LPaginas = 0
-        ' Um relatório preso para aqui, em 10 páginas.
-        AddHandler LRelatorio.PrintDocument.PrintPage, Sub(s, e)
-                                                           LPaginas += 1
-                                                           e.Cancel = LPaginas >= 10
-                                                       End Sub
+        Dim LPaginas = ContarPaginasAteDez(LRelatorio.PrintDocument)
         LRelatorio.Print()
-        Assert.Equal(2, LPaginas)
+        Assert.Equal(2, LPaginas())
     End Sub
 
     ''' <summary>Dados de 3 páginas: o cliente e o valor (com formatador) de cada uma.</summary>

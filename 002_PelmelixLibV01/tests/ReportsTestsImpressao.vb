@@ -225,6 +225,19 @@ Friend Module ImpressaoTeste
         e.Graphics.FillRectangle(Brushes.Black, 100, 100 + 150 * APagina, 100, 60)
     End Sub
 
+    ''' <summary>
+    ''' Conta as páginas que ADocumento imprime e devolve quem as lê; um relatório preso para na
+    ''' 10ª página, em vez de gerar páginas sem fim.
+    ''' </summary>
+    Function ContarPaginasAteDez(ADocumento As PrintDocument) As Func(Of Integer)
+        Dim LPaginas = 0
+        AddHandler ADocumento.PrintPage, Sub(s, e)
+                                             LPaginas += 1
+                                             e.Cancel = LPaginas >= 10
+                                         End Sub
+        Return Function() LPaginas
+    End Function
+
 End Module
 
 Friend Class PalavraLida
