@@ -103,7 +103,7 @@ namespace RenveTra
                 grp = dir.Children.Find(sGrupo.Substring(sGrupo.LastIndexOf('\\') + 1), "group");
                 if (grp != null)
                 {
-                    grp.Invoke("Add", new object[] { usr.Path.ToString() });
+                    grp.Invoke("Add", new object[] { usr.Path });
                 }
             }
             catch (Exception ex)

@@ -17,7 +17,7 @@ namespace RenveTra.Tests
     {
         private static readonly string FComandos = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelmelix Solutions", "Comandos Backup");
         private readonly string FPasta = Path.Combine(Path.GetTempPath(), "renvetra_" + Guid.NewGuid().ToString("N"));
-        private readonly string FBanco = "i3_" + Guid.NewGuid().ToString("N").Substring(0, 8);
+        private readonly string FBanco = "teste_" + Guid.NewGuid().ToString("N").Substring(0, 8);
         private readonly List<string> FMensagens = new List<string>();
         private bool FTerminou;
 
