@@ -3,11 +3,9 @@ Namespace ConnectionStringFactory
         ''' <summary>
         ''' Uses the same name list as ConnectionControlsFactories, because each panel factory
         ''' builds its parser from its own provider name. Spaces around the name are ignored. An
-        ''' unknown name leaves LResult as Nothing and returns it.
+        ''' unknown name returns Nothing.
         ''' </summary>
         Public Shared Function GetFactory(ByVal AProviderName As String) As ConnectionStringParserFactory
-            Dim LResult As ConnectionStringParserFactory = Nothing
-
             Select Case AProviderName.Trim()
 
                 Case "MySql.Data.MySqlClient" : Return New MySQLConnectionStringParser(AProviderName)
@@ -28,7 +26,7 @@ Namespace ConnectionStringFactory
 
             End Select
 
-            Return LResult
+            Return Nothing
         End Function
     End Class
 End Namespace
