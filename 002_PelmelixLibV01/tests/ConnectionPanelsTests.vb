@@ -6,7 +6,7 @@ Imports Pelmelix.Lib.V01.DB
 Imports Pelmelix.Lib.V01.Security
 
 ''' <summary>
-''' Painéis de conexão e parsers (L12) com a senha guardada por Crypt (L13): cada painel num Form sob
+''' Painéis de conexão e parsers com a senha guardada por Crypt: cada painel num Form sob
 ''' Xvfb, carregado de uma cadeia salva, editado pelo teclado (WM_CHAR), escrito de volta, salvo com
 ''' AddStoredConnection e decifrado por DBConnection.
 ''' </summary>
@@ -59,7 +59,7 @@ Public Class ConnectionPanelsTests
     <InlineData("Oracle.ManagedDataAccess.Client", "txtServer,Data Source,ORCL_ANTIGO,ORCL_NOVO|txtUser,User ID,usr_antigo,usr_novo", "", "Password")>
     <InlineData("FirebirdSql.Data.FirebirdClient", "txtServer,data source,srv-antigo,srv-novo|txtDatabase,initial catalog,C:\dados\ANTIGO.FDB,C:\dados\NOVO.FDB|txtUser,user id,SYSDBA,usr_novo", "", "Password")>
     <InlineData("System.Data.OleDb", "txtProvider,Provider,Microsoft.Jet.OLEDB.4.0,Microsoft.ACE.OLEDB.12.0|txtDatasource,Data source,C:\dados\antigo.mdb,C:\dados\novo.mdb|txtUser,User ID,Admin,usr_novo", "", "Jet OLEDB:Database Password")>
-    Public Sub L12_PainelCarregaEditaEscreveESalvaComSenhaCifrada(AProvider As String, ACampos As String, AOutras As String, ASenhaDecifrada As String)
+    Public Sub PainelCarregaEditaEscreveESalvaComSenhaCifrada(AProvider As String, ACampos As String, AOutras As String, ASenhaDecifrada As String)
         Dim LCampos = ACampos.Split("|"c).Select(Function(c) c.Split(","c)).ToList()
         Dim LSalva = String.Join(";", LCampos.Select(Function(c) c(1) & "=" & c(2))) & ";Password=" & Crypt.Encrypt("senha antiga") & AOutras
 
@@ -92,7 +92,7 @@ Public Class ConnectionPanelsTests
         LDaos.SetValue(Nothing, Nothing)
         Dim LStored = DBStoredConnections.Instance()
         Dim LAtiva = LStored.ActiveConnectionName
-        Dim LNome = "i5_" & Guid.NewGuid().ToString("N")
+        Dim LNome = "conexao_" & Guid.NewGuid().ToString("N")
         Try
             LStored.AddStoredConnection(LNome, LEscrita, AProvider)
             Dim LDecifrada As New System.Data.Common.DbConnectionStringBuilder() With {
@@ -108,7 +108,7 @@ Public Class ConnectionPanelsTests
     <Theory>
     <InlineData("Servidor", FbServerType.Default, "Embutido", FbServerType.Embedded)>
     <InlineData("Embutido", FbServerType.Embedded, "Servidor", FbServerType.Default)>
-    Public Sub L12_FirebirdTipoDoServidorComParserEntregue(AItem As String, ATipo As FbServerType, AOutroItem As String, AOutroTipo As FbServerType)
+    Public Sub FirebirdTipoDoServidorComParserEntregue(AItem As String, ATipo As FbServerType, AOutroItem As String, AOutroTipo As FbServerType)
         Dim LFactory As New FirebirdConnectionControlsFactory("FirebirdSql.Data.FirebirdClient")
         LFactory.ConnectionStringParser = New FirebirdConnectionStringParser("FirebirdSql.Data.FirebirdClient")
         Dim LPainel = Mostrar(LFactory)
@@ -128,7 +128,7 @@ Public Class ConnectionPanelsTests
     End Sub
 
     <Fact>
-    Public Sub L12_ProvedorDesconhecidoNaoTemPainelNemParser()
+    Public Sub ProvedorDesconhecidoNaoTemPainelNemParser()
         Assert.Null(ConnectionControlsFactories.GetFactory("Npgsql"))
         Assert.Null(ConnectionStringParserFactories.GetFactory("Npgsql"))
     End Sub

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports Pelmelix.Lib.V01.Controls
 
 ''' <summary>
-''' Controles sem banco (L14-L19, L24-L30) num Form, sob Xvfb, com teclas e cliques mandados como
+''' Controles sem banco num Form, sob Xvfb, com teclas e cliques mandados como
 ''' mensagens de janela (WM_KEYDOWN/WM_CHAR/WM_KEYUP, WM_LBUTTONDOWN/UP) ao controle com o foco.
 ''' </summary>
 Public Class ControlsTests
@@ -33,7 +33,7 @@ Public Class ControlsTests
         Application.DoEvents()
     End Sub
 
-    ' ---------------------------------------------------------------- L14
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub DateTextBox_OitoDigitosDaoBindingDataEEvento()
         Dim LData As New DateTextBox, LEventos As Integer = 0
@@ -99,7 +99,7 @@ Public Class ControlsTests
         Assert.Equal("", LData.MaskedBox.Text.Trim(" "c, "/"c))
     End Sub
 
-    ' ---------------------------------------------------------------- L15
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub DecimalTextBox_FiltraTeclasCasasSinalEFormataAoSair()
         Dim LDec As New DecimalTextBox With {.AllowNegative = True}, LRecusadas As New List(Of Char)
@@ -141,7 +141,7 @@ Public Class ControlsTests
         Assert.Equal("75", LDec.Text)
     End Sub
 
-    ' ---------------------------------------------------------------- L16
+    ' ----------------------------------------------------------------
     <Theory>
     <InlineData("12345678901", Document.CPF, "123.456.789-01", False)>
     <InlineData("12345678000195", Document.CNPJ, "12.345.678/0001-95", False)>
@@ -191,7 +191,7 @@ Public Class ControlsTests
         Assert.Equal("345678000195", LDoc.Text)
     End Sub
 
-    ' ---------------------------------------------------------------- L17
+    ' ----------------------------------------------------------------
     <Theory>
     <InlineData("7", "07:00")>
     <InlineData("123", "12:30")>
@@ -221,7 +221,7 @@ Public Class ControlsTests
         Assert.Equal("10:15", LHora.Text)
     End Sub
 
-    ' ---------------------------------------------------------------- L18
+    ' ----------------------------------------------------------------
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
@@ -235,7 +235,7 @@ Public Class ControlsTests
         Assert.False(LTexto.ReadOnly)
     End Sub
 
-    ' ---------------------------------------------------------------- L19
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub ComboEdit_BotaoF3EBindingField()
         Dim LCombo As New ComboEdit, LCliques As New List(Of Object), LMudancas As New List(Of Object)
@@ -278,7 +278,7 @@ Public Class ControlsTests
         Assert.Equal("", LErros.GetError(LTb))
     End Sub
 
-    ' ---------------------------------------------------------------- L24
+    ' ----------------------------------------------------------------
     Private Shared Function Quadrado(ACor As Color) As Bitmap
         Dim LBmp As New Bitmap(16, 15)
         Using LG = Graphics.FromImage(LBmp)
@@ -334,7 +334,7 @@ Public Class ControlsTests
         Assert.Equal(Tuple.Create(Color.FromArgb(0, 0, 255), True), DesenharItem(LSemLista, 2))
     End Sub
 
-    ' ---------------------------------------------------------------- L25
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub ValueComboBox_ItensPorValorTextoECancelamento()
         Dim LCombo As New ValueComboBox, LCancelar As Boolean = False, LMudou As Integer = 0
@@ -377,7 +377,7 @@ Public Class ControlsTests
         Assert.True(LetraClaraSelecionado(LCombo, 0))
     End Sub
 
-    ' ---------------------------------------------------------------- L26
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub CustomSelectionEntity_PassaLinhasEntrePaineisEFiltra()
         Dim LSel As New CustomSelectionEntity
@@ -404,7 +404,7 @@ Public Class ControlsTests
         Assert.Equal(3, LOrigem.Rows.Count)
     End Sub
 
-    ' ---------------------------------------------------------------- L27
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub MultiStateToggleButton_CliqueAvancaEMenuEscolhe()
         Dim LBotao As New MultiStateToggleButton
@@ -432,7 +432,7 @@ Public Class ControlsTests
         Assert.Null(LVazio.BackgroundImage)
     End Sub
 
-    ' ---------------------------------------------------------------- L28
+    ' ----------------------------------------------------------------
     Private Shared Sub ClicarCaixa(AArvore As TreeView, ANo As TreeNode)
         Clicar(AArvore, ANo.Bounds.Left - 8, ANo.Bounds.Top + ANo.Bounds.Height \ 2)
         Application.DoEvents()
@@ -492,7 +492,7 @@ Public Class ControlsTests
         Assert.Equal(CheckBoxState.Checked, LSolto.Estado)
     End Sub
 
-    ' ---------------------------------------------------------------- L29
+    ' ----------------------------------------------------------------
     Private Shared Function Trabalho(AThreads As List(Of Integer), APassos As Integer) As DoWorkEventHandler
         Return Sub(s, e)
                    Dim LEstado = DirectCast(e.Argument, BackgroundTaskState)
@@ -599,7 +599,7 @@ Public Class ControlsTests
         Assert.True(LEstado.QtdProcessados < 1000)
     End Sub
 
-    ' ---------------------------------------------------------------- L30
+    ' ----------------------------------------------------------------
     <Fact>
     Public Sub ProgressBarPlusWaitPanelEMenuItemPrivilegio()
         Dim LBarra As New ProgressBarPlus, LAvisos As New List(Of Integer)

@@ -1,7 +1,7 @@
 Imports System.Configuration
 Imports Pelmelix.Lib.V01.DB
 
-''' <summary>Jobs L1-L11 on the MariaDB of .ci/run, through the library's own classes.</summary>
+''' <summary>Data access on the MariaDB of .ci/run, through the library's own classes.</summary>
 Public Class DataAccessTests
     Implements IDisposable
 
@@ -46,7 +46,7 @@ Public Class DataAccessTests
     End Function
 
     <Fact>
-    Public Sub L1_ConexaoAtivaDoConfigEDaoSegueATrocaDePadrao()
+    Public Sub ConexaoAtivaDoConfigEDaoSegueATrocaDePadrao()
         Dim LStored = DBStoredConnections.Instance()
         Assert.Equal(TestDatabase.ConnectionName, LStored.ActiveConnectionName)
         Dim LDao As New DBDao("")
@@ -77,7 +77,7 @@ Public Class DataAccessTests
 
     ''' <summary>A host starting with a blank stored entry: it is dropped and ConnectionDefault still read.</summary>
     <Fact>
-    Public Sub L1_EntradaEmBrancoERemovidaEOPadraoAindaELido()
+    Public Sub EntradaEmBrancoERemovidaEOPadraoAindaELido()
         Dim LHost = AppDomain.CreateDomain("dat_host", Nothing, AppDomain.CurrentDomain.SetupInformation)
         Try
             LHost.DoCallBack(AddressOf HostComEntradaEmBranco)
@@ -96,7 +96,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L2_ConexaoAbreComSenhaDecifradaEParametroComPrefixo()
+    Public Sub ConexaoAbreComSenhaDecifradaEParametroComPrefixo()
         Assert.Contains("Password=" & Pelmelix.Lib.V01.Security.Crypt.Encrypt("pelmelix"), DBStoredConnections.Instance().ActiveConnection.ConnectionString)
         Using LConn = DBConnection.newCustomConnection("")
             LConn.Open()
@@ -108,7 +108,7 @@ Public Class DataAccessTests
 
     ''' <summary>newConnection opens the string it is given (here with a closing ";"), though the active one is cached.</summary>
     <Fact>
-    Public Sub L2_ConexaoAbreACadeiaInformada()
+    Public Sub ConexaoAbreACadeiaInformada()
         DBConnection.newCustomConnection("").Dispose()
         Using LConn = DBConnection.newConnection(TestDatabase.StoredConnectionString() & ";Character Set=latin1;")
             LConn.Open()
@@ -118,7 +118,7 @@ Public Class DataAccessTests
 
     ''' <summary>Threads asking at once for a connection not yet cached, as in a web application, all get its string.</summary>
     <Fact>
-    Public Sub L2_PedidosSimultaneosDeUmaConexaoNova()
+    Public Sub PedidosSimultaneosDeUmaConexaoNova()
         Dim LCadeia = TestDatabase.StoredConnectionString()
         For LVez = 1 To 10
             Dim LNome = "dat_" & Guid.NewGuid().ToString("N")
@@ -129,7 +129,7 @@ Public Class DataAccessTests
 
     ''' <summary>A DAO on a transaction of another named connection (SQLite, which Mono registers).</summary>
     <Fact>
-    Public Sub L2_DaoSobreTransacaoDeConexaoNomeadaUsaOProvedorDela()
+    Public Sub DaoSobreTransacaoDeConexaoNomeadaUsaOProvedorDela()
         Dim LConns = DBStoredConnections.Instance().ConnectionSettingsCollection
         LConns.Add(New ConnectionStringSettings("dat_sqlite", "Data Source=:memory:", "Mono.Data.Sqlite"))
         Try
@@ -148,7 +148,7 @@ Public Class DataAccessTests
 
     ''' <summary>Parameters and a query built for a named connection take its provider's prefix and rules.</summary>
     <Fact>
-    Public Sub L2_ParametroEConsultaDeConexaoNomeadaSeguemSeuProvedor()
+    Public Sub ParametroEConsultaDeConexaoNomeadaSeguemSeuProvedor()
         Dim LConns = DBStoredConnections.Instance().ConnectionSettingsCollection
         LConns.Add(New ConnectionStringSettings("dat_sql", "Data Source=dat", "System.Data.SqlClient"))
         Try
@@ -165,7 +165,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L3_PreencheNavegaELocaliza()
+    Public Sub PreencheNavegaELocaliza()
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Bia", "Caio")
         Dim LDao As New DBDao("")
@@ -203,7 +203,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L4_LiveDaoIncluiAlteraEGrava()
+    Public Sub LiveDaoIncluiAlteraEGrava()
         Dim LId = NovoId()
         Dim LDao As New DBLiveDao("")
         LDao.OpenEmptyTable("tpessoa")
@@ -224,7 +224,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L4_LiveDaoExcluiEGrava()
+    Public Sub LiveDaoExcluiEGrava()
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Bia")
         Dim LDao As New DBLiveDao("")
@@ -243,7 +243,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L5_SequenciaPorNome()
+    Public Sub SequenciaPorNome()
         Dim LNome = "dat_" & Guid.NewGuid().ToString("N")
         Try
             Assert.Equal({1, 2, 7}, {DBSequence.GetSequence(LNome), DBSequence.GetSequence(LNome), DBSequence.GetSequence(LNome, 5)})
@@ -274,7 +274,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L6_ConfiguracoesGuardamTiposESeparamDonos()
+    Public Sub ConfiguracoesGuardamTiposESeparamDonos()
         Dim LChave = "dat_" & Guid.NewGuid().ToString("N")
         Dim LDono = New Random().Next(1000000, 2000000000)
         Dim LApp As New AppData() : Grava(LApp, LChave, "app") : LApp.SaveAppData()
@@ -299,7 +299,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L7_ConsultaComInLikeFiltroAninhadoJuncaoEOrdem()
+    Public Sub ConsultaComInLikeFiltroAninhadoJuncaoEOrdem()
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Bia", "Caio", "Davi")
         Dim LItens = {"caneta", "lápis", "caderno", "borracha", "cola"}
@@ -330,7 +330,7 @@ Public Class DataAccessTests
     End Class
 
     <Fact>
-    Public Sub L8_ComandosInsertUpdateDeleteAlteramLinhas()
+    Public Sub ComandosInsertUpdateDeleteAlteramLinhas()
         Dim LId = NovoId()
         Using LConn = DBConnection.newCustomConnection("")
             LConn.Open()
@@ -354,7 +354,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L9_FragmentosDeDataNuloETextoRodamNoMariaDBNoMesmoSentido()
+    Public Sub FragmentosDeDataNuloETextoRodamNoMariaDBNoMesmoSentido()
         Dim LIni = "CAST('2024-01-31' AS DATE)"
         Dim LDao As New DBDao("")
         LDao.Fill("SELECT " & DBUtils.BuildAddDate(LIni, DBIntervaloData.Mes, 1) & " AS Mes, " &
@@ -367,7 +367,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L10_ColunasCopiaEDistinctEmTexto()
+    Public Sub ColunasCopiaEDistinctEmTexto()
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana", "Ana", "Bia")
         Dim LDao As New DBDao("")
@@ -396,7 +396,7 @@ Public Class DataAccessTests
     End Sub
 
     <Fact>
-    Public Sub L11_PesquisaRapidaAcrescentaFiltroAosParametrosMantidos()
+    Public Sub PesquisaRapidaAcrescentaFiltroAosParametrosMantidos()
         Dim LTag As String = Nothing
         Dim LIds = NovasPessoas(LTag, "Ana Souza", "Bia Lima", "Caio Souza")
         Dim LDao As New DBDao("")

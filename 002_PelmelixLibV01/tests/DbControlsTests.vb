@@ -5,15 +5,15 @@ Imports Pelmelix.Lib.V01.Controls
 Imports Pelmelix.Lib.V01.DB
 
 ''' <summary>
-''' Controles que leem e gravam no banco (L20-L23, L25, L26) num Form sob Xvfb, contra o MariaDB:
-''' cada teste cria a sua tabela (i7_ + marca) e as pessoas de tpessoa com a sua marca, e digita,
+''' Controles que leem e gravam no banco num Form sob Xvfb, contra o MariaDB:
+''' cada teste cria a sua tabela (teste_ + marca) e as pessoas de tpessoa com a sua marca, e digita,
 ''' clica e escolhe como o usuário (mensagens de janela ao controle com o foco).
 ''' </summary>
 Public Class DbControlsTests
     Implements IDisposable
 
     Private ReadOnly FMarca As String = "q" & Guid.NewGuid().ToString("N").Substring(0, 7)
-    Private ReadOnly FTabela As String = "i7_" & FMarca
+    Private ReadOnly FTabela As String = "teste_" & FMarca
     Private ReadOnly FForm As New Form With {.Size = New Size(700, 400), .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
     Private ReadOnly FPessoas As New List(Of Integer)
 
@@ -28,7 +28,7 @@ Public Class DbControlsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         FForm.Dispose()
-        TestDatabase.Execute("DROP TABLE IF EXISTS " & FTabela & ", i7d_" & FMarca)
+        TestDatabase.Execute("DROP TABLE IF EXISTS " & FTabela & ", testedoc_" & FMarca)
         TestDatabase.Execute("DELETE FROM tsequence WHERE NomSequence = @p0", FTabela)
         For Each LId In FPessoas
             TestDatabase.Execute("DELETE FROM tpessoa WHERE NidPessoa = @p0", LId)
@@ -39,9 +39,9 @@ Public Class DbControlsTests
         Return ACombo.Items.Cast(Of Object).Select(Function(i) ACombo.GetItemText(i)).ToList()
     End Function
 
-    ' ---------------------------------------------------------------- L20
+    ' ----------------------------------------------------------------
     <Fact>
-    Public Sub L20_AutoComplete_DigitarTresLetrasListaEEscolhe()
+    Public Sub AutoComplete_DigitarTresLetrasListaEEscolhe()
         Dim LAuto As New AutoCompleteComboBox With {.TableName = FTabela, .ValueMember = "NidCor", .NumberOfKeys = 3, .Width = 300, .DropDownWidth = 300}
         LAuto.DisplayMembers.Add(New DisplayMember With {.Field = "NomCor", .PercentSize = 60})
         LAuto.DisplayMembers.Add(New DisplayMember With {.Field = "SigCor", .PercentSize = 40, .DisplayHeader = "Sigla"})
@@ -71,9 +71,9 @@ Public Class DbControlsTests
         Assert.Equal(1, LAdd)
     End Sub
 
-    ' ---------------------------------------------------------------- L21
+    ' ----------------------------------------------------------------
     <Fact>
-    Public Sub L21_ComboBoxButtom_CarregaEmBrancoPrimeiroOrdenadoEBotao()
+    Public Sub ComboBoxButtom_CarregaEmBrancoPrimeiroOrdenadoEBotao()
         Dim LCombo As New ComboBoxButtom With {.TableName = FTabela, .DisplayMember = "NomCor", .ValueMember = "NidCor"}
         Dim LCliques As New List(Of Object)
         AddHandler LCombo.OnButtonClick, Sub(s) LCliques.Add(s)
@@ -93,12 +93,12 @@ Public Class DbControlsTests
         Assert.Equal({LCombo.Button}, LCliques)
     End Sub
 
-    ' ---------------------------------------------------------------- L22
+    ' ----------------------------------------------------------------
     <Theory>
     <InlineData("*")>
     <InlineData("NomCor;NidCor|SigCor")>
     <InlineData("NidCor,NomCor,SigCor,NomCorCurto")>
-    Public Sub L22_SuggestAppend_ListaComCodigoEGravaODigitado(ACampos As String)
+    Public Sub SuggestAppend_ListaComCodigoEGravaODigitado(ACampos As String)
         TestDatabase.Execute("INSERT INTO tsequence (NomSequence, ValSequence) VALUES (@p0, 41)", FTabela)
         TestDatabase.Execute("ALTER TABLE " & FTabela & " ADD NomCorCurto VARCHAR(10) NULL")
         Dim LCombo As New ComboBoxSuggestAppend With {.Table = FTabela, .FieldNid = "NidCor", .FieldDisplay = "NomCor", .FieldCod = "CodCor", .FieldsTable = ACampos,
@@ -129,7 +129,7 @@ Public Class DbControlsTests
         Assert.Equal(LLargura, LCombo.Width)
     End Sub
 
-    ' ---------------------------------------------------------------- L23
+    ' ----------------------------------------------------------------
     Private Shared FProximaPessoa As Integer = 1700000000 + New Random().Next(0, 100000) * 1000
 
     ''' <summary>Pessoas "marca nome" em tpessoa, com ids desta execução.</summary>
@@ -143,7 +143,7 @@ Public Class DbControlsTests
     End Function
 
     <Fact>
-    Public Sub L23_ComboBoxPessoa_DigitarCarregaEscolheConfereESalva()
+    Public Sub ComboBoxPessoa_DigitarCarregaEscolheConfereESalva()
         Dim LIds = NovasPessoas("Maria", "Marcos", "Ana")
         Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3}
         Mostrar(FForm, LPessoa)
@@ -181,7 +181,7 @@ Public Class DbControlsTests
     End Sub
 
     <Fact>
-    Public Sub L23_ComboBoxPessoa_BuscaOTextoDigitadoComATeclaFinal()
+    Public Sub ComboBoxPessoa_BuscaOTextoDigitadoComATeclaFinal()
         NovasPessoas("Joana", "Jonas", "Júlia")
         Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .HabilitarInsertButton = True}
         Mostrar(FForm, LPessoa)
@@ -208,11 +208,11 @@ Public Class DbControlsTests
     End Function
 
     <Fact>
-    Public Sub L23_ComboBoxPessoa_JuncaoEEtiquetaDoDiferenciador()
+    Public Sub ComboBoxPessoa_JuncaoEEtiquetaDoDiferenciador()
         Dim LIds = NovasPessoas("Maria", "Marcos", "Mário")
-        TestDatabase.Execute("CREATE TABLE i7d_" & FMarca & " (NidDocPessoa INT NOT NULL PRIMARY KEY, DesCpf VARCHAR(20) NULL)")
-        TestDatabase.Execute("INSERT INTO i7d_" & FMarca & " VALUES (@p0, '12345678900'), (@p1, '')", LIds(0), LIds(1))
-        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .TableJoin = "i7d_" & FMarca, .FieldJoinMaster = "NidPessoa",
+        TestDatabase.Execute("CREATE TABLE testedoc_" & FMarca & " (NidDocPessoa INT NOT NULL PRIMARY KEY, DesCpf VARCHAR(20) NULL)")
+        TestDatabase.Execute("INSERT INTO testedoc_" & FMarca & " VALUES (@p0, '12345678900'), (@p1, '')", LIds(0), LIds(1))
+        Dim LPessoa As New ComboBoxPessoa With {.NumberOfKeys = FMarca.Length + 3, .TableJoin = "testedoc_" & FMarca, .FieldJoinMaster = "NidPessoa",
                                                 .FieldJoinDetail = "NidDocPessoa", .CampoDiferenciador = "DesCpf", .EtiquetaDiferenciador = "CPF "}
         Mostrar(FForm, LPessoa)
         LPessoa.InitializeComboBox()
@@ -225,13 +225,13 @@ Public Class DbControlsTests
         Assert.True(TintaNoItem(LPessoa.ComboBox, 1, Enumerable.Range(0, 60)))
 
         ' Listas de junção desiguais: o erro chega a quem inicializa
-        Dim LDesigual As New ComboBoxPessoa With {.TableJoin = "i7d_" & FMarca, .FieldJoinMaster = "NidPessoa;NomPessoa", .FieldJoinDetail = "NidDocPessoa"}
+        Dim LDesigual As New ComboBoxPessoa With {.TableJoin = "testedoc_" & FMarca, .FieldJoinMaster = "NidPessoa;NomPessoa", .FieldJoinDetail = "NidDocPessoa"}
         Assert.Throws(Of IndexOutOfRangeException)(Sub() LDesigual.InitializeComboBox())
     End Sub
 
-    ' ---------------------------------------------------------------- L25
+    ' ----------------------------------------------------------------
     <Fact>
-    Public Sub L25_ValueComboBox_PopulaPorTabelaEPorConsultaComEmBranco()
+    Public Sub ValueComboBox_PopulaPorTabelaEPorConsultaComEmBranco()
         Dim LCombo As New ValueComboBox With {.Width = 200}
         Mostrar(FForm, LCombo)
 
@@ -258,7 +258,7 @@ Public Class DbControlsTests
         Assert.Equal("VM - Vermelho", LCombo.Text)
     End Sub
 
-    ' ---------------------------------------------------------------- L26
+    ' ----------------------------------------------------------------
     ''' <summary>A subclasse do programa: busca a linha pela coluna chave ao validar a caixa.</summary>
     Private Class SelecaoDeCores
         Inherits ComboSelectionEntity
@@ -281,7 +281,7 @@ Public Class DbControlsTests
     End Class
 
     <Fact>
-    Public Sub L26_ComboSelectionEntity_ChaveDigitadaPoeALinhaNaLista()
+    Public Sub ComboSelectionEntity_ChaveDigitadaPoeALinhaNaLista()
         Dim LSel As New SelecaoDeCores(FTabela)
         Mostrar(FForm, LSel)
 

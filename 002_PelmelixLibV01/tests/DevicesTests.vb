@@ -10,7 +10,7 @@ Imports Pelmelix.Lib.V01.Devices.Scanner
 Public Class DevicesTests
     Implements IDisposable
 
-    Private ReadOnly FPasta As String = Path.Combine(Path.GetTempPath(), "devices_i10_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly FPasta As String = Path.Combine(Path.GetTempPath(), "devices_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly FPagina As String
 
     ' A page of four coloured quarters, fed to the WIA stand-in's scanner.

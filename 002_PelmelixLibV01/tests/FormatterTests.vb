@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Windows.Forms
 Imports Pelmelix.Lib.V01.Formatter
 
-' L44 (Formatter/*) e L45 (FormatUtils), com a cultura pt-BR dos usuários.
+' Formatter/* e FormatUtils, com a cultura pt-BR dos usuários.
 Public Class FormatterTests
 
     Private Shared Function Formatador(AClasse As String) As FormatterBase
@@ -13,7 +13,7 @@ Public Class FormatterTests
         Return Date.ParseExact(ATexto, "yyyy-MM-dd", CultureInfo.InvariantCulture)
     End Function
 
-    ' L44: cada formatador como IFormatProvider de String.Format; documentos com zeros à esquerda.
+    ' Cada formatador como IFormatProvider de String.Format; documentos com zeros à esquerda.
     <Theory>
     <InlineData("CPFFormatter", "01234567890", "012.345.678-90")>
     <InlineData("CPFFormatter", "00000000191", "000.000.001-91")>
@@ -152,7 +152,7 @@ Public Class FormatterTests
         Assert.Equal("", FormatUtils.FormateCode(""))
     End Sub
 
-    ' L45: linhas inativas de uma grade ligada a uma tabela ficam cinza.
+    ' Linhas inativas de uma grade ligada a uma tabela ficam cinza.
     <Fact>
     Public Sub LinhaInativaDaGradeFicaCinza()
         Dim LTabela As New DataTable()

@@ -4,14 +4,14 @@ Imports Pelmelix.Lib.V01.DB
 Imports Pelmelix.Lib.V01.Reports
 
 ''' <summary>
-''' L32: PrintMasterDetail com pedidos (mestre) lidos do MariaDB e a consulta dos itens (detalhe)
+''' PrintMasterDetail com pedidos (mestre) lidos do MariaDB e a consulta dos itens (detalhe)
 ''' feita por pedido, lido de volta nas imagens das páginas que o PrintDocument produz. (Impresso na
 ''' fila PDF, o texto some sob Mono: libgdiplus põe o texto em pontos e não nas unidades da página.)
 ''' </summary>
 Public Class MasterDetailTests
     Implements IDisposable
 
-    Private ReadOnly FMarca As String = "i7md" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Private ReadOnly FMarca As String = "pedido" & Guid.NewGuid().ToString("N").Substring(0, 8)
 
     Public Sub New()
         TestDatabase.Prepare()
@@ -80,7 +80,7 @@ Public Class MasterDetailTests
     End Function
 
     <Fact>
-    Public Sub L32_ItensDeCadaPedidoSobOPedido()
+    Public Sub ItensDeCadaPedidoSobOPedido()
         Pedido(1, "Ana Souza", "Caneta azul", "Caderno")
         Pedido(2, "Bruno Lima")
         Pedido(3, "Carla Dias", "Borracha")
@@ -88,7 +88,7 @@ Public Class MasterDetailTests
     End Sub
 
     <Fact>
-    Public Sub L32_DetalhesContinuamNaPaginaSeguinteEQuebraPorMestre()
+    Public Sub DetalhesContinuamNaPaginaSeguinteEQuebraPorMestre()
         Pedido(1, "Ana Souza", Enumerable.Range(1, 100).Select(Function(i) "Item " & i).ToArray())
         Pedido(2, "Bruno Lima", "Borracha")
         Dim LPaginas = Paginas(Relatorio())
@@ -109,7 +109,7 @@ Public Class MasterDetailTests
     ''' página seguinte, sem repetir o pedido, e sai numa página só; o relatório não gera páginas sem fim.
     ''' </summary>
     <Fact>
-    Public Sub L32_ItemMaisAltoQueAPaginaNaoPrendeORelatorio()
+    Public Sub ItemMaisAltoQueAPaginaNaoPrendeORelatorio()
         TestDatabase.Execute("ALTER TABLE " & FMarca & "i MODIFY DesItem TEXT NOT NULL")
         Pedido(1, "Ana Souza", String.Join(vbLf, Enumerable.Range(1, 200)), "Borracha")
         Dim LRel = Relatorio()
@@ -121,7 +121,7 @@ Public Class MasterDetailTests
     End Sub
 
     <Fact>
-    Public Sub L32_ImprimeDoPreview()
+    Public Sub ImprimeDoPreview()
         Dim LToken = NomeUnico()
         Pedido(1, "Ana Souza", "Caneta " & LToken)
         Dim LArq = ImprimirPeloPreview(Sub() Relatorio().ShowPriviewDialog(), LToken)

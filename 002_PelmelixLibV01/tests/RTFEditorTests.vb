@@ -6,7 +6,7 @@ Imports Pelmelix.Lib.V01
 Imports Pelmelix.Lib.V01.Controls
 
 ''' <summary>
-''' Editor de texto rico (L37) e RTFUtils (L38) num Form sob Xvfb: o texto digitado, as barras
+''' Editor de texto rico e RTFUtils num Form sob Xvfb: o texto digitado, as barras
 ''' clicadas com o mouse, os diálogos (cor, arquivo, mensagem, preview) respondidos de um timer.
 ''' </summary>
 Public Class RTFEditorTests
@@ -85,13 +85,13 @@ Public Class RTFEditorTests
     End Function
 
     ''' <summary>
-    ''' L37: digita duas palavras, muda face e tamanho da primeira pelos combos, e sobre as duas
+    ''' Digita duas palavras, muda face e tamanho da primeira pelos combos, e sobre as duas
     ''' (fontes mistas) liga negrito, itálico e sublinhado pelos botões; cada uma guarda a sua
     ''' fonte. Depois alinha pelos botões, e numa segunda linha soma estilos a uma palavra
     ''' selecionada com o mouse.
     ''' </summary>
     <Fact>
-    Public Sub L37_EditorFormataUmaSelecaoDeFontesMistas()
+    Public Sub EditorFormataUmaSelecaoDeFontesMistas()
         Digitar(FCaixa, "Primeira Segunda." & vbCr & "Terceira linha")
         Dim LFace = "DejaVu Serif"
         Selecionar(FCaixa, 0, 8)
@@ -139,7 +139,7 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37/L38: digita duas linhas, escolhe face e tamanho nos combos para a primeira palavra,
+    ''' Digita duas linhas, escolhe face e tamanho nos combos para a primeira palavra,
     ''' anda com as setas, seleciona com o mouse, vai ao fim da linha e digita uma nova: nenhuma
     ''' exceção (a barra, ao mostrar a fonte, não a aplica de volta), e cada trecho guarda a fonte
     ''' escolhida.
@@ -147,7 +147,7 @@ Public Class RTFEditorTests
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
-    Public Sub L37_L38_EditarEAndarComAsSetasSemExcecao(AUtils As Boolean)
+    Public Sub EditarEAndarComAsSetasSemExcecao(AUtils As Boolean)
         Dim LCaixa = FCaixa, LFontes = FEditor.cmbFontes.ComboBox, LTamanhos = FEditor.cmbTamanho.ComboBox
         If AUtils Then
             Dim LBox As New PrintRichTextBox With {.Dock = DockStyle.Bottom, .Font = New Font("DejaVu Sans", 10)}
@@ -184,7 +184,7 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37/L38: a cor escolhida no ColorDialog vai para a seleção e o rótulo; cancelado o diálogo,
+    ''' A cor escolhida no ColorDialog vai para a seleção e o rótulo; cancelado o diálogo,
     ''' nada muda.
     ''' </summary>
     <Theory>
@@ -192,7 +192,7 @@ Public Class RTFEditorTests
     <InlineData(False, False)>
     <InlineData(True, True)>
     <InlineData(True, False)>
-    Public Sub L37_L38_CorDoDialogoSoQuandoConfirmada(AUtils As Boolean, AConfirmar As Boolean)
+    Public Sub CorDoDialogoSoQuandoConfirmada(AUtils As Boolean, AConfirmar As Boolean)
         Dim LRotulo As New Label
         Digitar(FCaixa, "Colorido")
         FCaixa.Select(0, 4)
@@ -210,11 +210,11 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37: as macros viram um menu (os subitens, submenus); escolher uma acrescenta o seu texto;
+    ''' As macros viram um menu (os subitens, submenus); escolher uma acrescenta o seu texto;
     ''' a que só agrupa não acrescenta nada. Refeito o menu, nada se repete; sem macros, some.
     ''' </summary>
     <Fact>
-    Public Sub L37_MacroEscolhidaAcrescentaOTexto()
+    Public Sub MacroEscolhidaAcrescentaOTexto()
         Digitar(FCaixa, "Prezado ")
         FEditor.MacroItens = New List(Of RTFEditor.MacroItem) From {New RTFEditor.MacroItem("Cliente", "[NOME]"),
             New RTFEditor.MacroItem("Datas", "") With {.SubItens = New List(Of RTFEditor.MacroItem) From {New RTFEditor.MacroItem("Hoje", "[HOJE]")}}}
@@ -234,11 +234,11 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37: salva o texto formatado num .rtf, começa um novo (sem salvar), abre o arquivo de volta
+    ''' Salva o texto formatado num .rtf, começa um novo (sem salvar), abre o arquivo de volta
     ''' com a formatação; copia uma palavra e cola no fim.
     ''' </summary>
     <Fact>
-    Public Sub L37_SalvaNovoAbreCopiaECola()
+    Public Sub SalvaNovoAbreCopiaECola()
         Dim LArquivo = IO.Path.Combine(IO.Path.GetTempPath(), NomeUnico() & ".rtf")
         Digitar(FCaixa, "Texto salvo ")
         Selecionar(FCaixa, 6, 11)
@@ -260,12 +260,12 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37/L38: no Novo o usuário quer salvar, mas cancela o diálogo de arquivo: o texto fica.
+    ''' No Novo o usuário quer salvar, mas cancela o diálogo de arquivo: o texto fica.
     ''' </summary>
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
-    Public Sub L37_L38_NovoNaoLimpaQuandoOSalvarECancelado(AUtils As Boolean)
+    Public Sub NovoNaoLimpaQuandoOSalvarECancelado(AUtils As Boolean)
         Digitar(FCaixa, "Não salvo")
         Dim LRespostas As New Queue(Of String())({New String() {"Salvar Arquivo", "Yes"}, New String() {"Save As", "Cancel"}})
         Using LTimer As New Timer With {.Interval = 100}
@@ -283,12 +283,12 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37: um texto de 60 linhas em 14 pontos, com título centrado e linha final à direita: o
+    ''' Um texto de 60 linhas em 14 pontos, com título centrado e linha final à direita: o
     ''' preview o divide em páginas, e o que se imprime delas traz cada linha uma vez, em ordem,
     ''' com o alinhamento de cada parágrafo.
     ''' </summary>
     <Fact>
-    Public Sub L37_ImprimeOTextoEmPaginas()
+    Public Sub ImprimeOTextoEmPaginas()
         Dim LToken = NomeUnico()
         FCaixa.Text = "Relatório " & LToken & vbLf & String.Join(vbLf, Enumerable.Range(1, 60).Select(Function(n) "Linha " & n.ToString("00") & " do texto")) & vbLf & "Fim"
         FCaixa.SelectAll()
@@ -315,11 +315,11 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L37: a palavra sublinhada pelo botão sai sublinhada na página do preview, que a impressão
+    ''' A palavra sublinhada pelo botão sai sublinhada na página do preview, que a impressão
     ''' repete: a última linha de tinta sob ela é um traço contínuo.
     ''' </summary>
     <Fact>
-    Public Sub L37_ImprimeOSublinhado()
+    Public Sub ImprimeOSublinhado()
         Digitar(FCaixa, "Sublinhado")
         Selecionar(FCaixa, 0, 10)
         ClicarItem("btnUnderline")
@@ -337,12 +337,12 @@ Public Class RTFEditorTests
     End Sub
 
     ''' <summary>
-    ''' L38: as chamadas de RTFUtils sobre uma PrintRichTextBox com a barra do host: estilos pelos
+    ''' As chamadas de RTFUtils sobre uma PrintRichTextBox com a barra do host: estilos pelos
     ''' botões sobre fontes mistas, face e tamanho pelos combos, alinhamentos, estado da barra,
     ''' salvar, novo, abrir, copiar e colar.
     ''' </summary>
     <Fact>
-    Public Sub L38_RTFUtilsSobreUmaPrintRichTextBox()
+    Public Sub RTFUtilsSobreUmaPrintRichTextBox()
         Dim LCaixa As New PrintRichTextBox With {.Dock = DockStyle.Bottom, .Font = New Font("DejaVu Sans", 10)}
         Dim LNegrito As New ToolStripButton, LItalico As New ToolStripButton, LSublinhado As New ToolStripButton
         Dim LFontes As New ComboBox, LTamanhos As New ComboBox, LCor As New Label, LBarra As New ToolStrip

@@ -8,7 +8,7 @@ Imports Pelmelix.Lib.V01.Output
 Imports Pelmelix.Lib.V01.Reports
 
 ''' <summary>
-''' Relatórios e impressão (jobs L31, L33-L36, L39, L40). Sob o Mono um PrintDocument impresso
+''' Relatórios e impressão. Sob o Mono um PrintDocument impresso
 ''' direto na fila põe o texto fora do lugar (libgdiplus), então os relatórios são impressos como
 ''' o host faz: pelo preview, que repete as imagens das páginas; o texto impresso é lido pelo OCR.
 ''' </summary>
@@ -29,14 +29,14 @@ Public Class ReportsTests
     End Function
 
     ''' <summary>
-    ''' L36: o preview mostra as 3 páginas e imprime repetindo as suas imagens: pelo botão
+    ''' O preview mostra as 3 páginas e imprime repetindo as suas imagens: pelo botão
     ''' imprimir, ou pelo de configurar impressora com cópias e intervalo de páginas.
     ''' </summary>
     <Theory>
     <InlineData(0, 0, 0, "1,2,3")>
     <InlineData(2, 0, 0, "1,2,3,1,2,3")>
     <InlineData(1, 2, 3, "2,3")>
-    Public Sub L36_PreviewImprimeRepetindoAsPaginas(ACopias As Integer, ADe As Integer, AAte As Integer, AEsperado As String)
+    Public Sub PreviewImprimeRepetindoAsPaginas(ACopias As Integer, ADe As Integer, AAte As Integer, AEsperado As String)
         Using LDoc = DocumentoDeTresPaginas(), LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
             Assert.True(LDialogo.UseAntiAlias)
             LDialogo.Show()
@@ -57,11 +57,11 @@ Public Class ReportsTests
     End Sub
 
     ''' <summary>
-    ''' L36: o botão imprimir, clicado antes que o preview tenha páginas (logo ao abrir), não faz
+    ''' O botão imprimir, clicado antes que o preview tenha páginas (logo ao abrir), não faz
     ''' nada e não dá erro; o preview segue e mostra as 3 páginas.
     ''' </summary>
     <Fact>
-    Public Sub L36_ImprimirAntesDasPaginasNaoFazNada()
+    Public Sub ImprimirAntesDasPaginasNaoFazNada()
         Using LDoc = DocumentoDeTresPaginas(), LDialogo As New PrintPreviewDialogPlus With {.Document = LDoc}
             LDialogo.Show()
             ClicarNaBarra(LDialogo, "Imprimir")
@@ -91,12 +91,12 @@ Public Class ReportsTests
     End Class
 
     ''' <summary>
-    ''' L31: PrintDataTable com título, subtítulo, colunas com formatadores e uma calculada, filtro,
+    ''' PrintDataTable com título, subtítulo, colunas com formatadores e uma calculada, filtro,
     ''' ordem e sombreado: o preview tem várias páginas, e o que se imprime delas traz cabeçalho,
     ''' só as linhas do filtro, na ordem pedida, e o rodapé com o número de cada página.
     ''' </summary>
     <Fact>
-    Public Sub L31_PrintDataTableMostraEImprimeAsPaginas()
+    Public Sub PrintDataTableMostraEImprimeAsPaginas()
         Dim LToken = NomeUnico()
         Dim LTabela As New DataTable
         LTabela.Columns.Add("Codigo", GetType(Integer))
@@ -146,11 +146,11 @@ Public Class ReportsTests
     End Sub
 
     ''' <summary>
-    ''' L31: uma linha mais alta que a página vazia (uma observação de 200 linhas) sai cortada numa
+    ''' Uma linha mais alta que a página vazia (uma observação de 200 linhas) sai cortada numa
     ''' página só, e a linha seguinte na próxima; o relatório não gera páginas sem fim.
     ''' </summary>
     <Fact>
-    Public Sub L31_LinhaMaisAltaQueAPaginaNaoPrendeORelatorio()
+    Public Sub LinhaMaisAltaQueAPaginaNaoPrendeORelatorio()
         Dim LTabela As New DataTable
         LTabela.Columns.Add("Obs", GetType(String))
         LTabela.Rows.Add(String.Join(vbLf, Enumerable.Range(1, 200)))
@@ -185,14 +185,14 @@ Public Class ReportsTests
     End Function
 
     ''' <summary>
-    ''' L33: layout fixo de blocos de texto, dados e figura sobre 3 páginas de dados; cada página
+    ''' Layout fixo de blocos de texto, dados e figura sobre 3 páginas de dados; cada página
     ''' sai Copies vezes (uma vez com Copies 0), todas com o mesmo número de cópias.
     ''' </summary>
     <Theory>
     <InlineData(0, "Ana,Bruno,Carla")>
     <InlineData(1, "Ana,Bruno,Carla")>
     <InlineData(2, "Ana,Ana,Bruno,Bruno,Carla,Carla")>
-    Public Sub L33_LayoutFixoImprimeCadaPaginaComAsCopias(ACopias As Integer, AEsperado As String)
+    Public Sub LayoutFixoImprimeCadaPaginaComAsCopias(ACopias As Integer, AEsperado As String)
         Dim LToken = NomeUnico()
         Dim LLayout As New PrintPageLayout
         LLayout.PrintItems.Add(New TextBlock With {.Rect = New Rectangle(100, 100, 600, 40), .Label = "Empresa:", .Text = LToken})
@@ -210,11 +210,11 @@ Public Class ReportsTests
     End Sub
 
     ''' <summary>
-    ''' L33: um layout de tabela posiciona suas células na grade (4 colunas de 200, linhas de 100),
+    ''' Um layout de tabela posiciona suas células na grade (4 colunas de 200, linhas de 100),
     ''' o documento preenche as de dados a cada página, e são elas as impressas.
     ''' </summary>
     <Fact>
-    Public Sub L33_LayoutDeTabelaPosicionaPreencheEImprimeAsCelulas()
+    Public Sub LayoutDeTabelaPosicionaPreencheEImprimeAsCelulas()
         Dim LToken = NomeUnico()
         Dim LLayout As New PrintTableLayout(800, 1000, 4, 10)
         LLayout.PrintItems.Add(New TextCell With {.Column = 0, .Row = 0, .ColSpan = 2, .RowSpan = 1, .Label = "Empresa:", .Text = LToken})
@@ -232,11 +232,11 @@ Public Class ReportsTests
     End Sub
 
     ''' <summary>
-    ''' L40: o PrintPage do próprio host usa PrintPage, PrintUtils (cabeçalho e rodapé),
+    ''' O PrintPage do próprio host usa PrintPage, PrintUtils (cabeçalho e rodapé),
     ''' PrintColumns e PrintTextBox; o que o preview imprime traz tudo, em duas páginas.
     ''' </summary>
     <Fact>
-    Public Sub L40_HostImprimeComOsAuxiliaresDePagina()
+    Public Sub HostImprimeComOsAuxiliaresDePagina()
         Dim LToken = NomeUnico()
         Dim LTabela As New DataTable
         LTabela.Columns.Add("Produto", GetType(String))
@@ -304,12 +304,12 @@ Public Class ReportsTests
     End Class
 
     ''' <summary>
-    ''' L34: sobre uma tabela ordenada, com quebra por estado (que muda de página) e por cidade, o
+    ''' Sobre uma tabela ordenada, com quebra por estado (que muda de página) e por cidade, o
     ''' host recebe cabeçalho, linhas e rodapé de cada grupo, com os totais de cada nível; o rodapé
     ''' do estado só sai quando ele tem mais de uma cidade.
     ''' </summary>
     <Fact>
-    Public Sub L34_OutputManagerEmiteCadaGrupoComTotaisEQuebraDePagina()
+    Public Sub OutputManagerEmiteCadaGrupoComTotaisEQuebraDePagina()
         Dim LTabela As New DataTable
         LTabela.Columns.Add("Estado", GetType(String))
         LTabela.Columns.Add("Cidade", GetType(String))
@@ -349,11 +349,11 @@ Public Class ReportsTests
     End Sub
 
     ''' <summary>
-    ''' L35: o usuário clica os links para montar a cadeia de quebras (no máximo 3; clicar de novo
+    ''' O usuário clica os links para montar a cadeia de quebras (no máximo 3; clicar de novo
     ''' tira o nível), e dela saem os BreakLevels e o ORDER BY.
     ''' </summary>
     <Fact>
-    Public Sub L35_UsuarioMontaAsQuebrasPelosLinks()
+    Public Sub UsuarioMontaAsQuebrasPelosLinks()
         Using LForm As New Form, LEntidade As New OutputBreakNodeEntity With {.Dock = DockStyle.Fill}
             LForm.Controls.Add(LEntidade)
             Dim LTotal As New SomaDoValor
@@ -389,9 +389,9 @@ Public Class ReportsTests
         End Using
     End Sub
 
-    ''' <summary>L39: CarregarImpressoras enche o combo com as filas do CUPS e escolhe a primeira.</summary>
+    ''' <summary>CarregarImpressoras enche o combo com as filas do CUPS e escolhe a primeira.</summary>
     <Fact>
-    Public Sub L39_CarregarImpressorasListaAsFilasDoCups()
+    Public Sub CarregarImpressorasListaAsFilasDoCups()
         Using LCombo As New ComboBox
             PrinterUtils.CarregarImpressoras(LCombo)
             Dim LFilas = Executar("lpstat", "-e").Split(ControlChars.Lf).Where(Function(l) l <> "").ToList()

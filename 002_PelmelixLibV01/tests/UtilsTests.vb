@@ -2,15 +2,15 @@ Imports System.Globalization
 Imports System.Windows.Forms
 Imports Pelmelix.Lib.V01.Helpers
 
-' L46 (MaskUtils), L47 (Feriado), L48 (Agrupamentos/ConsultaHelper), L49 (TextUtils),
-' L50 (Util) e L51 (PathUtils), com a cultura pt-BR dos usuários.
+' MaskUtils, Feriado, Agrupamentos/ConsultaHelper, TextUtils,
+' Util e PathUtils, com a cultura pt-BR dos usuários.
 Public Class UtilsTests
 
     Private Shared Function Data(ATexto As String) As Date
         Return Date.ParseExact(ATexto, {"yyyy-MM-dd", "yyyy-MM-dd HH:mm"}, CultureInfo.InvariantCulture, DateTimeStyles.None)
     End Function
 
-    ' L46: a máscara numa MaskedTextBox, com os separadores da cultura.
+    ' A máscara numa MaskedTextBox, com os separadores da cultura.
     <Theory>
     <InlineData("GetMaskForCPF", "01234567890", "012.345.678-90")>
     <InlineData("GetMaskForCNPJ", "00000000000191", "00.000.000/0001-91")>
@@ -42,7 +42,7 @@ Public Class UtilsTests
         End Using
     End Sub
 
-    ' L47: os feriados nacionais de data fixa de um ano.
+    ' Os feriados nacionais de data fixa de um ano.
     <Fact>
     Public Sub FeriadosDoAno()
         Dim LFeriados = Feriado.GetFeriadosFixosAno(2025)
@@ -56,7 +56,7 @@ Public Class UtilsTests
         Assert.Same(LFeriados, Feriado.GetFeriadosFixosAno(2025))
     End Sub
 
-    ' L48: rótulo e enum de cada agrupamento, ida e volta; texto desconhecido cai em DIARIO.
+    ' Rótulo e enum de cada agrupamento, ida e volta; texto desconhecido cai em DIARIO.
     <Fact>
     Public Sub AgrupamentosIdaEVolta()
         Dim LTipos = Agrupamentos.Tipos
@@ -83,7 +83,6 @@ Public Class UtilsTests
         Assert.Equal(AAvanco, ConsultaHelper.GetAvanco(Data(AInicio), Data(AFimGeral), ATipo))
     End Sub
 
-    ' L49
     <Theory>
     <InlineData("Ação São José", "Acao Sao Jose")>
     <InlineData("ÁÉÍÓÚ àèìòù âêô ãõ Çç ü", "AEIOU aeiou aeo ao Cc u")>
@@ -91,7 +90,7 @@ Public Class UtilsTests
         Assert.Equal(AEsperado, TextUtils.RemoveAccents(AValor))
     End Sub
 
-    ' L50: texto convertido pela cultura; tipo mapeado para DbType.
+    ' Texto convertido pela cultura; tipo mapeado para DbType.
     <Fact>
     Public Sub ConverteTextoNoTipo()
         Assert.Equal(1234.56D, Util.ConvertObject("1.234,56", GetType(Decimal)))
@@ -110,10 +109,10 @@ Public Class UtilsTests
         Assert.Equal(AEsperado, Util.GetDbType(AType))
     End Sub
 
-    ' L51: pasta aninhada criada, diretório de um caminho, nome limpo (o executável: RenveTra.Tests).
+    ' Pasta aninhada criada, diretório de um caminho, nome limpo (o executável: RenveTra.Tests).
     <Fact>
     Public Sub CriaPastaAninhada()
-        Dim LBase = IO.Path.Combine(IO.Path.GetTempPath(), "i11_pathutils_" & Guid.NewGuid().ToString("N"))
+        Dim LBase = IO.Path.Combine(IO.Path.GetTempPath(), "pathutils_" & Guid.NewGuid().ToString("N"))
         Try
             Dim LPasta = PathUtils.GetSubFolder(LBase, "Pelmelix Solutions", "Comandos Backup")
             Assert.True(IO.Directory.Exists(IO.Path.Combine(LBase, "Pelmelix Solutions", "Comandos Backup")))
