@@ -8,7 +8,7 @@ Public Class PrintPreviewDialogPlus
     Inherits PrintPreviewDialog
 
 
-    Private Const FLAGS As Integer = &H24
+    Private Const FLAGS As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
 
     Private Shared FPreviewType As Type = GetType(PrintPreviewControl)
     Private Shared FDialogType As Type = GetType(PrintPreviewDialog)
@@ -235,11 +235,9 @@ Public Class PrintPreviewDialogPlus
     End Sub
 
     Private Function GetPageImage(APageNumber As Int32) As Image
-        Dim VCurrentPage As Int32 = APageNumber
-
         ' pageInfo holds one entry per page rendered in the preview, indexed from zero.
         Dim VPages As Printing.PreviewPageInfo() = FPageInfoField.GetValue(PrintPreviewControl)
-        Return VPages(VCurrentPage).Image
+        Return VPages(APageNumber).Image
 
     End Function
 
