@@ -173,7 +173,7 @@ Public Class OutputBreakNodeEntity
         Me.FLabelTop -= 22
         ATreeNodeArray = Me.TreeView.Nodes.Find(ALabelName, True)
         If ATreeNodeArray.Length > 0 Then
-            Me.DelItem(ALabelName, IIf(IsNothing(ATreeNodeArray(0)), Nothing, ATreeNodeArray(0)))
+            Me.DelItem(ALabelName, ATreeNodeArray(0))
         End If
     End Sub
     Private Sub LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
@@ -191,7 +191,7 @@ Public Class OutputBreakNodeEntity
         Me.TreeView.BeginUpdate()
         'Caso exista o nodo clicado, exclui o nodo, caso contrário inclui o nodo
         If ATreeNodeArray.Length > 0 Then
-            Me.DelItem(ANodeName, IIf(IsNothing(ATreeNodeArray(0)), Nothing, ATreeNodeArray(0)))
+            Me.DelItem(ANodeName, ATreeNodeArray(0))
         Else
             Me.AddItem(ANodeName, ANodeText)
         End If
@@ -205,7 +205,7 @@ Public Class OutputBreakNodeEntity
             If Me.TreeView.Nodes.Count = 0 Then
                 Me.TreeView.Nodes.Add(ANodeName, ANodeText)
             Else
-                Me.AddLastNode(ANodeName, ANodeText, IIf(IsNothing(Me.TreeView.Nodes(0)), Nothing, Me.TreeView.Nodes(0)))
+                Me.AddLastNode(ANodeName, ANodeText, Me.TreeView.Nodes(0))
             End If
         End If
     End Sub
