@@ -85,7 +85,7 @@ Namespace Controls
                     Return Estado
                 End If
 
-                Dim V01 As CheckBoxState = 0
+                Dim LEstadosVizinhos As CheckBoxState = 0
 
                 For Each TN As TreeNode In Parent.Nodes
                     Dim TNP As TreeNodePlus = TryCast(TN, TreeNodePlus)
@@ -93,16 +93,16 @@ Namespace Controls
                     If TNP IsNot Nothing Then
                         ' Sibling states are OR-ed together. Once the result is Indeterminate, the
                         ' remaining siblings are not read.
-                        V01 = V01 Or TNP.Estado
+                        LEstadosVizinhos = LEstadosVizinhos Or TNP.Estado
                     End If
 
-                    If V01 = CheckBoxState.Indeterminate Then
+                    If LEstadosVizinhos = CheckBoxState.Indeterminate Then
                         Exit For
                     End If
                 Next
 
                 ' A combined value of 0 is reported as Unchecked.
-                Return IIf(V01 = 0, CheckBoxState.Unchecked, V01)
+                Return IIf(LEstadosVizinhos = 0, CheckBoxState.Unchecked, LEstadosVizinhos)
             End Get
         End Property
 
