@@ -124,9 +124,9 @@ Public Class OutputManager
             Return True
         End If
 
-        For Each i As String In ABreakLevel.Fields
-            NewValue = DataTable.Rows(ARowNo)(i)
-            OldValue = DataTable.Rows(ARowNo - 1)(i)
+        For Each FieldName As String In ABreakLevel.Fields
+            NewValue = DataTable.Rows(ARowNo)(FieldName)
+            OldValue = DataTable.Rows(ARowNo - 1)(FieldName)
             If Not NewValue.Equals(OldValue) Then
                 Return True
             End If
