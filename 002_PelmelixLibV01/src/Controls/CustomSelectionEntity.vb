@@ -58,14 +58,14 @@ Public Class CustomSelectionEntity
         ' True for String columns and also for Object columns, whose values are then quoted as
         ' text.
         Dim wIsString = DataTable.Columns(AKeyField).DataType.IsAssignableFrom(GetType(String)) 'True se campo chave String
-        Dim di = "{0}," & IIf(wIsString, "'{1}'", "{1}")
+        Dim wItemFormat = "{0}," & IIf(wIsString, "'{1}'", "{1}")
         ' The seed '0' or 0 opens the list so every key can be appended after a comma; with table
         ' T and keys 5 and 7 the result is "T.ID IN(0,5,7)". Single quotes in string keys are
         ' doubled.
         Return String.Format("{0}{1} IN({2})", IIf(ATbl Is Nothing, "", ATbl & "."), AKeyField,
                                                GetKeyValues(AKeyField).
                                                 Aggregate(IIf(wIsString, "'0'", "0"),
-                                                          Function(a, i) String.Format(di, a, If(wIsString, CObj(Convert.ToString(i).Replace("'", "''")), i))))
+                                                          Function(a, i) String.Format(wItemFormat, a, If(wIsString, CObj(Convert.ToString(i).Replace("'", "''")), i))))
     End Function
 
     Function GetKeyValues(AKeyField As String) As IEnumerable(Of Object)
@@ -88,13 +88,13 @@ Public Class CustomSelectionEntity
     Dim FMinHeight As Integer = 79
 
     Private Sub CustomSelectionEntity_Resize(sender As Object, e As System.EventArgs) Handles Me.Resize
-        Dim z = "Tamanho mínimo do controle excedido"
+        Dim wMessage = "Tamanho mínimo do controle excedido"
         If Me.Size.Width < FMinWidth Then
-            Dim invalid As ApplicationException = New ApplicationException(z)
+            Dim invalid As ApplicationException = New ApplicationException(wMessage)
             invalid.Source = Me.ToString
         End If
         If Me.Size.Height < FMinHeight Then
-            Dim invalid As ApplicationException = New ApplicationException(z)
+            Dim invalid As ApplicationException = New ApplicationException(wMessage)
             invalid.Source = Me.ToString
         End If
 
