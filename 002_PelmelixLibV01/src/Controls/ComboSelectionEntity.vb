@@ -64,7 +64,7 @@ Public Class ComboSelectionEntity
     Private Sub ComboEdit_OnTextKeyPress(sender As Object, e As KeyPressEventArgs) Handles ComboEdit.OnTextKeyPress
         RaiseEvent OnTextKeyPress(sender, e)
         '--- ComboEdit
-        If Asc(e.KeyChar) = 13 Then
+        If Asc(e.KeyChar) = Keys.Enter Then
             ComboEdit.TextBox.Clear()
             ComboEdit.TextBox.Focus()
         End If
