@@ -27,11 +27,11 @@ Public Class HourTextBox
     ''' 23 or a minute above 59 clears the box, and empty text is left alone.
     ''' </summary>
     Private Sub SetHour()
-        Dim tmpDate As String = Me.Text.Replace(":", "").Trim
-        If tmpDate <> "" Then
-            If tmpDate.Length = 1 Then tmpDate = tmpDate.PadLeft(2, "0"c)
-            tmpDate = tmpDate.PadRight(4, "0"c)
-            Me.Text = tmpDate
+        Dim tmpDigitos As String = Me.Text.Replace(":", "").Trim
+        If tmpDigitos <> "" Then
+            If tmpDigitos.Length = 1 Then tmpDigitos = tmpDigitos.PadLeft(2, "0"c)
+            tmpDigitos = tmpDigitos.PadRight(4, "0"c)
+            Me.Text = tmpDigitos
 
             Dim tmpHora As Integer = 0
             Dim tmpMinuto As Integer = 0
