@@ -39,7 +39,7 @@ Public Class AutoCompleteComboBox
         cmbResult.ForeColor = Color.Black
         _DisplayMembers = New BindingList(Of DisplayMember)
         ' Keeps FColumns in step whenever display members are added or removed.
-        AddHandler DisplayMembers.ListChanged, AddressOf FDisplayMemberChanged
+        AddHandler DisplayMembers.ListChanged, AddressOf DisplayMembers_ListChanged
 
     End Sub
 
@@ -204,7 +204,7 @@ Public Class AutoCompleteComboBox
         End Get
     End Property
 
-    Private Sub FDisplayMemberChanged()
+    Private Sub DisplayMembers_ListChanged()
         ' Rebuilt from scratch each time. Every field gets a leading ", " so it follows the value
         ' member in the SELECT, e.g. Name and City give ", Name, City".
         FColumns = String.Empty
@@ -251,11 +251,11 @@ Public Class AutoCompleteComboBox
         Try
             ' Paired with EndUpdate in Finally so redrawing resumes even if the query fails.
             cmbResult.BeginUpdate()
-            Dim FDBDao As New DBDao("")
-            FDBDao.Fill(ACommand)
+            Dim LDBDao As New DBDao("")
+            LDBDao.Fill(ACommand)
             cmbResult.DisplayMember = DisplayMembers(0).Field
             ' A copy, so the list does not share the DAO's table.
-            cmbResult.DataSource = FDBDao.DataTable.Copy
+            cmbResult.DataSource = LDBDao.DataTable.Copy
             ' Selects the first match, or none when the query returned no rows.
             cmbResult.SelectedIndex = IIf(cmbResult.Items.Count > 0, 0, -1)
         Finally
