@@ -15,14 +15,14 @@ Public Class DBFilter
         ' significant digit first. For example, 0 gives "0", 36 gives "10" and 37 gives "11".
         Dim Part As Decimal = (Decimal.Remainder(ASeed, ParamParts.Length))
         ' CInt throws OverflowException once the quotient exceeds Integer.MaxValue.
-        Dim [Rem] As Integer = CInt(ASeed \ CULng(ParamParts.Length))
+        Dim Quotient As Integer = CInt(ASeed \ CULng(ParamParts.Length))
 
         ' A zero quotient means this is the leading digit, which ends the recursion.
-        If [Rem] = 0 Then
+        If Quotient = 0 Then
             Return ParamParts(Convert.ToInt32(Part))
         End If
 
-        Return IDFromSeed([Rem]) & ParamParts(Convert.ToInt32(Part))
+        Return IDFromSeed(Quotient) & ParamParts(Convert.ToInt32(Part))
     End Function
 
     ''' <summary>
