@@ -115,15 +115,15 @@ Namespace DB
 		''' </summary>
 		Public Shared Function LogicOperatorToString(ByVal ALogicOperator As LogicOperator) As String
 			Select Case ALogicOperator
-				Case Global.Pelmelix.Lib.V01.DB.LogicOperator.Or
+				Case LogicOperator.Or
 					Return " OR "
-				Case Global.Pelmelix.Lib.V01.DB.LogicOperator.Not
+				Case LogicOperator.Not
 					Return " NOT "
-				Case Global.Pelmelix.Lib.V01.DB.LogicOperator.AndNot
+				Case LogicOperator.AndNot
 					Return " AND NOT "
-				Case Global.Pelmelix.Lib.V01.DB.LogicOperator.OrNot
+				Case LogicOperator.OrNot
 					Return " OR NOT "
-				Case Global.Pelmelix.Lib.V01.DB.LogicOperator.Exists
+				Case LogicOperator.Exists
 					Return " EXISTS "
 				Case Else
 					Return " AND "

@@ -40,7 +40,7 @@ Namespace DB
 		End Function
 
 		Public Function AddField(ByVal AFieldName As String, Optional ByVal AAlias As String = Nothing) As DBField
-			Return AddField(AFieldName, Global.Pelmelix.Lib.V01.DB.AggregateFunction.None, AAlias)
+			Return AddField(AFieldName, AggregateFunction.None, AAlias)
 		End Function
 
 		Public Function AddField(ByVal AFieldName As String, ByVal AFunction As AggregateFunction, Optional ByVal AAlias As String = Nothing) As DBField
@@ -67,7 +67,7 @@ Namespace DB
 		End Function
 
 		Public Function AddGroup(ByVal AFieldName As String, Optional ByVal AAlias As String = Nothing) As DBField
-			Return AddGroup(AFieldName, Global.Pelmelix.Lib.V01.DB.AggregateFunction.None, AAlias)
+			Return AddGroup(AFieldName, AggregateFunction.None, AAlias)
 		End Function
 
 		Public Function AddGroup(ByVal AFieldName As String, ByVal AFunction As AggregateFunction, Optional ByVal AAlias As String = Nothing) As DBField
@@ -275,7 +275,7 @@ Namespace DB
 			' and every other operator gives "x IS NULL".
 			If ADBFilter.SubSelect Is Nothing AndAlso ADBFilter.Value Is Nothing Then
 				' if the filter has no subselect or value => IS NULL or IS NOT NULL
-				Return If(ADBFilter.CompareType = Global.Pelmelix.Lib.V01.DB.CompareOperator.Different, " NOT ", " ") & ADBFilter.FieldName & " IS NULL "
+				Return If(ADBFilter.CompareType = CompareOperator.Different, " NOT ", " ") & ADBFilter.FieldName & " IS NULL "
 			End If
 			Dim LTmpl As String = "{0} {1} {2}"
 			Dim LOper As String = CompareOperatorToString(ADBFilter.CompareType)
@@ -288,7 +288,7 @@ Namespace DB
 			Dim LParam As String = FParamChar + ADBFilter.ID
 			If ADBFilter.SubSelect IsNot Nothing Then
 				LParam = "(" + ADBFilter.SubSelect.GetText() + ")"
-			ElseIf ADBFilter.CompareType = Global.Pelmelix.Lib.V01.DB.CompareOperator.[In] Then
+			ElseIf ADBFilter.CompareType = CompareOperator.[In] Then
 				Dim LParams As String = String.Empty
 				Dim LFirst As Boolean = True
 				Dim LNdx As Integer = 0
