@@ -13,7 +13,7 @@ Public Class DBFilter
     Public Function IDFromSeed(ByVal ASeed As UInt64) As String
         ' IDFromSeed writes the seed in base 36, using ParamParts as the digits with the most
         ' significant digit first. For example, 0 gives "0", 36 gives "10" and 37 gives "11".
-        Dim Part As Decimal = (Decimal.Remainder(ASeed, ParamParts.Length))
+        Dim Part As Decimal = Decimal.Remainder(ASeed, ParamParts.Length)
         ' CInt throws OverflowException once the quotient exceeds Integer.MaxValue.
         Dim Quotient As Integer = CInt(ASeed \ CULng(ParamParts.Length))
 

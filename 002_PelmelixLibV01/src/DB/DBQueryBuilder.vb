@@ -282,7 +282,7 @@ Namespace DB
 
 			' A DBField value compares two columns and creates no parameter.
 			If TypeOf ADBFilter.Value Is DBField Then
-				Return String.Format(LTmpl, ADBFilter.FieldName, LOper, CType((ADBFilter.Value), DBField).GetText)
+				Return String.Format(LTmpl, ADBFilter.FieldName, LOper, CType(ADBFilter.Value, DBField).GetText)
 			End If
 			' This name has to match the name CreateParameter builds from the same filter ID.
 			Dim LParam As String = FParamChar + ADBFilter.ID

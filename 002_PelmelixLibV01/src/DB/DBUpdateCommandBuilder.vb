@@ -53,7 +53,7 @@ Public Class DBUpdateCommandBuilder
 
         ' Drops the trailing ";". A model with no properties leaves an empty field list.
         If updatedFields <> "" Then
-            updatedFields = (Left(updatedFields, updatedFields.Length - 1))
+            updatedFields = Left(updatedFields, updatedFields.Length - 1)
         End If
 
 
