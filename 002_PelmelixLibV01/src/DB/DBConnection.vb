@@ -94,11 +94,11 @@ Public Class DBConnection
             Dim RB As New System.Text.StringBuilder
 
             ' Vamos adicionando as outras propriedades, tipo... todos os "Se Não" do Conn.String !
-            For Each BM As String In AConnectionString.Split(";")
+            For Each Segment As String In AConnectionString.Split(";")
                 ' A blank segment, as after a closing semicolon, holds no property.
-                If BM.Trim() = "" Then Continue For
-                Dim VName As String = BM.Substring(0, BM.IndexOf("="))
-                Dim VVal As String = BM.Substring(BM.IndexOf("=") + 1).Replace("""", "")
+                If Segment.Trim() = "" Then Continue For
+                Dim VName As String = Segment.Substring(0, Segment.IndexOf("="))
+                Dim VVal As String = Segment.Substring(Segment.IndexOf("=") + 1).Replace("""", "")
 
                 ' Verifica se existe a palavra PAssword  dentro da connString (em qualquer posição)!
                 If VName.ToUpper() = "PASSWORD" OrElse VName.ToUpper() = "JET OLEDB:DATABASE PASSWORD" Then

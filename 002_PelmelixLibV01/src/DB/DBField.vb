@@ -81,7 +81,7 @@ Public Class DBField
         ' Only a Nothing alias leaves out the AS suffix. The alias always comes after any
         ' aggregate wrapper, e.g. FieldName "Price", Sum, alias "Total" gives "SUM(Price) AS
         ' Total".
-        Dim FA As String = If(Me.[Alias] Is Nothing, String.Empty, " AS " & Me.[Alias])
+        Dim VALIAS As String = If(Me.[Alias] Is Nothing, String.Empty, " AS " & Me.[Alias])
         Dim VFMT As String = "{0}"
         Dim VNAME As String = Me.FieldName
 
@@ -118,7 +118,7 @@ Public Class DBField
         End Select
 
         ' Retornando valor.
-        Return String.Format(VFMT, VNAME) & FA
+        Return String.Format(VFMT, VNAME) & VALIAS
     End Function
 End Class
 End Namespace

@@ -206,10 +206,10 @@ Public Class DBJoinClause
         ' Parentheses are added only when there are several conditions. Conditions are
         ' concatenated with no separator, because each one after the first carries its own
         ' operator.
-        Dim MF As Boolean = Me.Conditions.Count > 1
+        Dim MoreThanOne As Boolean = Me.Conditions.Count > 1
 
         ' Inicio.
-        If MF Then
+        If MoreThanOne Then
             SB.Append("(")
         End If
 
@@ -219,7 +219,7 @@ Public Class DBJoinClause
         Next
 
         ' fim.
-        If MF Then
+        If MoreThanOne Then
             SB.Append(")")
         End If
 
