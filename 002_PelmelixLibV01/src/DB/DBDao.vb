@@ -1,4 +1,3 @@
-Imports Pelmelix.Lib.V01.Utils
 Imports System.ComponentModel
 Imports System.Data.Common
 
