@@ -442,7 +442,7 @@ Namespace DB
                     ' accepts, so it is sent as that earliest value. Only parameters on the select
                     ' command are changed.
                     If DateTime.MinValue.Equals(parameter.Value) Then
-                        parameter.Value = New DateTime(1753, 1, 1)
+                        parameter.Value = SqlTypes.SqlDateTime.MinValue.Value
                     End If
                 Next parameter
             End If
