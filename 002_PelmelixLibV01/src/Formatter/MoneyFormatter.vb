@@ -16,7 +16,7 @@ Public Class MoneyFormatter : Inherits ValueFormaterBase
 
         ' Positives print plainly, negatives in parentheses without a minus sign, and zero as
         ' 0.00. Under en-US, -1234.5 prints (1,234.50), and unparsable text prints 0.00.
-        Return tmp.ToString("#,##0.00;(#,##0.00);0.00", Me.Culture)
+        Return tmp.ToString("#,##0.00;(#,##0.00);0.00", Culture)
     End Function
 End Class
 End Namespace

@@ -9,7 +9,7 @@ Public Class ShortDateFormatter : Inherits ValueFormaterBase
         Else
             ' The "\/" escapes print a literal slash whatever the culture's separator. A failed
             ' parse prints 01/01.
-            Date.TryParse(AObject.ToString(), Me.Culture, Globalization.DateTimeStyles.AssumeLocal, tmp)
+            Date.TryParse(AObject.ToString(), Culture, Globalization.DateTimeStyles.AssumeLocal, tmp)
         End If
 
         Return tmp.ToString("dd\/MM")

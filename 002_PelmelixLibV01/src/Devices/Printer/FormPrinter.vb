@@ -173,11 +173,11 @@ Namespace Devices.Printer
         ''' </summary>
         Public Sub WritePos(ByVal AYPos As Integer, ByVal AXPos As Integer, ByVal AText As String, ByVal AWidth As Integer, ByVal AAlignment As Alignment)
             Select Case AAlignment
-                Case AAlignment.Left
+                Case Alignment.Left
                     AText = AText.PadRight(AWidth)
-                Case AAlignment.Right
+                Case Alignment.Right
                     AText = AText.PadLeft(AWidth)
-                Case AAlignment.Center
+                Case Alignment.Center
                     Dim dif As Integer = (AWidth - AText.Length)
                     Dim meio As Integer = CInt(dif / 2 + AText.Length)
                     AText = AText.PadRight(meio)
