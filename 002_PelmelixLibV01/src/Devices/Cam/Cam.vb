@@ -179,7 +179,7 @@ Namespace Devices.Cam
             End If
             ' The height is narrowed with CShort, so values above 32767 throw OverflowException
             ' before any window is made.
-            hHwnd = capCreateCaptureWindowA(iDevice, &H50000000, 0, 0, FOutputWidth, _
+            hHwnd = capCreateCaptureWindowA(iDevice, WS_CHILD Or WS_VISIBLE, 0, 0, FOutputWidth, _
             CShort(FOutputHeight), parentH, 0)
 
             If (Not setCam()) Then
