@@ -385,8 +385,8 @@ Public Class PrintMasterDetail
 		FPrintControls = Nothing
 	End Sub
 	Private Sub PrintHeader(ByRef e As System.Drawing.Printing.PrintPageEventArgs)
-		Dim t As PrintTools = FPrintControls.PrintToolsList("Header")
-		Dim t2 As PrintTools = FPrintControls.PrintToolsList("Title")
+		Dim HeaderTools As PrintTools = FPrintControls.PrintToolsList("Header")
+		Dim TitleTools As PrintTools = FPrintControls.PrintToolsList("Title")
 
 		Dim stringFormat As New StringFormat()
 		' The logo box is 150 by 75. Title and subtitle each take half its height to the right of
@@ -404,19 +404,19 @@ Public Class PrintMasterDetail
 		If Not Image Is Nothing Then
 			e.Graphics.DrawImage(Image, imageRect)
 		End If
-		e.Graphics.DrawString(Title, t2.Font, t2.Brush, textRect, stringFormat)
-		e.Graphics.DrawString(SubTitle, t.Font, t.Brush, textRect2, stringFormat)
+		e.Graphics.DrawString(Title, TitleTools.Font, TitleTools.Brush, textRect, stringFormat)
+		e.Graphics.DrawString(SubTitle, HeaderTools.Font, HeaderTools.Brush, textRect2, stringFormat)
 		' Move past the logo plus a 5-unit gap before drawing the rule.
 		FPrintControls.NewLine(ImgSize.Height + 5)
-		e.Graphics.DrawLine(t.Pen, e.MarginBounds.Left, FPrintControls.YPos, e.MarginBounds.Right, FPrintControls.YPos)
+		e.Graphics.DrawLine(HeaderTools.Pen, e.MarginBounds.Left, FPrintControls.YPos, e.MarginBounds.Right, FPrintControls.YPos)
 
 
 		' Print the Report Column titles
 		FPrintControls.NewLine(10)
-		FPrintControls.NewLine(FPrintColumnsMaster.PrintHeader(e, t.Font, t.Brush, e.MarginBounds.Left, FPrintControls.YPos))
+		FPrintControls.NewLine(FPrintColumnsMaster.PrintHeader(e, HeaderTools.Font, HeaderTools.Brush, e.MarginBounds.Left, FPrintControls.YPos))
 		' Detail headers print under the master headers, shifted by the detail indent.
-		FPrintControls.NewLine(FPrintColumnsDetail.PrintHeader(e, t.Font, t.Brush, e.MarginBounds.Left + FRecuoDetalhe, FPrintControls.YPos))
-		e.Graphics.DrawLine(t.Pen, e.MarginBounds.Left, FPrintControls.YPos, e.MarginBounds.Right, FPrintControls.YPos)
+		FPrintControls.NewLine(FPrintColumnsDetail.PrintHeader(e, HeaderTools.Font, HeaderTools.Brush, e.MarginBounds.Left + FRecuoDetalhe, FPrintControls.YPos))
+		e.Graphics.DrawLine(HeaderTools.Pen, e.MarginBounds.Left, FPrintControls.YPos, e.MarginBounds.Right, FPrintControls.YPos)
 		FPrintControls.NewLine(5)
 	End Sub
 	Private Sub PrintMaster(ByRef e As System.Drawing.Printing.PrintPageEventArgs)
@@ -426,13 +426,13 @@ Public Class PrintMasterDetail
 		FPrintControls.NewLine(FPrintColumnsDetail.PrintDetail(e, e.MarginBounds.Left + FRecuoDetalhe, FPrintControls.YPos))
 	End Sub
 	Private Sub PrintFooter(ByRef e As System.Drawing.Printing.PrintPageEventArgs)
-		Dim t As PrintTools = FPrintControls.PrintToolsList("Footer")
+		Dim FooterTools As PrintTools = FPrintControls.PrintToolsList("Footer")
 		' The footer is drawn at the bottom margin whatever YPos is, on and just below the margin
 		' line.
-		e.Graphics.DrawLine(t.Pen, e.MarginBounds.Left, e.MarginBounds.Bottom, e.MarginBounds.Right, e.MarginBounds.Bottom)
-		e.Graphics.DrawString(Date.Now, t.Font, t.Brush, e.MarginBounds.Left, e.MarginBounds.Bottom)
+		e.Graphics.DrawLine(FooterTools.Pen, e.MarginBounds.Left, e.MarginBounds.Bottom, e.MarginBounds.Right, e.MarginBounds.Bottom)
+		e.Graphics.DrawString(Date.Now, FooterTools.Font, FooterTools.Brush, e.MarginBounds.Left, e.MarginBounds.Bottom)
 		' The page number starts 50 units left of the right margin.
-		e.Graphics.DrawString("Pág. " & FPrintControls.PageNumber.ToString, t.Font, t.Brush, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
+		e.Graphics.DrawString("Pág. " & FPrintControls.PageNumber.ToString, FooterTools.Font, FooterTools.Brush, e.MarginBounds.Right - 50, e.MarginBounds.Bottom)
 	End Sub
 #End Region
 
