@@ -51,22 +51,22 @@ Public class FixedLayoutDocument
 		Dim CopyCount As Integer = 0
 		' Loads a page's data only once, so repeated copies of that page reuse the blocks already
 		' filled. Blocks with no entry for this page keep the previous page's values.
-		Dim LastProcessedFakePage As Integer = -1 : Dim LoadFakePage = Sub()
-													   If PageCount > -1 AndAlso Page > LastProcessedFakePage Then
-														   For Each PD In PageDataList.FindAll(Function(d) d.Page = Page) : Dim PrintData As PrintData = PD
+		Dim LastLoadedPage As Integer = -1 : Dim LoadPageData = Sub()
+													   If PageCount > -1 AndAlso Page > LastLoadedPage Then
+														   For Each PD As PrintData In PageDataList.FindAll(Function(d) d.Page = Page)
 															   ' Data whose name matches no block is ignored; if
 															   ' two blocks share a name, only the first is filled.
-															   Dim DB As DataBlock = DataBlocks.Find(Function(d) d.Name.Equals(PrintData.Name))
+															   Dim DB As DataBlock = DataBlocks.Find(Function(d) d.Name.Equals(PD.Name))
 															   If DB Is Nothing = False Then
-																   DB.Data = PrintData
+																   DB.Data = PD
 															   End If
 														   Next
-														   LastProcessedFakePage = Page
+														   LastLoadedPage = Page
 													   End If
 												   End Sub
 		AddHandler FPrintDocument.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
 												 FPrintPage.NewPage(e)
-												 LoadFakePage()
+												 LoadPageData()
 												 PageLayout.Print(FPrintPage)
 												 ' CopyCount counts repeats of the current page; Page
 												 ' advances once the page has printed Copies times
