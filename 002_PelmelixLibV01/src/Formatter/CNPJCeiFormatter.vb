@@ -14,12 +14,12 @@ Public Class CNPJCEIFormatter : Inherits MaskedFormatterBase
         Dim strNumber As String = AObject.ToString
         ' Every non-digit is dropped first, so an already punctuated value is formatted again
         ' rather than rejected by the numeric parse in the base.
-        Dim tmp As String = New String((From c As Char In strNumber
+        Dim strDigits As String = New String((From c As Char In strNumber
                                          Where Char.IsDigit(c)).ToArray())
 
         ' Eleven digits take the CPF mask and twelve the CEI/CNO mask. Any other count, empty
         ' included, falls to the CNPJ mask.
-        Select Case tmp.Length
+        Select Case strDigits.Length
             Case 11 'CPF
                 FMask = "###'.'###'.'###'-'##"
                 ' FLength must equal the mask's width without quotes (14 here), or the
@@ -33,7 +33,7 @@ Public Class CNPJCEIFormatter : Inherits MaskedFormatterBase
                 FLength = 18
         End Select
 
-        Return MyBase.Format(tmp)
+        Return MyBase.Format(strDigits)
     End Function
 
 End Class

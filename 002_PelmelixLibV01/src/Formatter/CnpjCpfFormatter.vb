@@ -15,11 +15,11 @@ Public Class CNPJCPFFormatter : Inherits MaskedFormatterBase
 
         ' Only digits are kept, so a value that is already punctuated still parses as a number in
         ' the base.
-        Dim tmp As String = New String((From c As Char In strNumber
+        Dim strDigits As String = New String((From c As Char In strNumber
                                         Where Char.IsDigit(c)).ToArray())
 
         'Com 11 digitos formata como CPF, senão como CNPJ
-        Select Case tmp.Length
+        Select Case strDigits.Length
             Case 11
                 FMask = "###'.'###'.'###'-'##"
                 ' This is the printed width of the CPF mask once the quotes are removed. The base
@@ -30,7 +30,7 @@ Public Class CNPJCPFFormatter : Inherits MaskedFormatterBase
                 FLength = 18
         End Select
 
-        Return MyBase.Format(tmp)
+        Return MyBase.Format(strDigits)
 
     End Function
 

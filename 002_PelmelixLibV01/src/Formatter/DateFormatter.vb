@@ -11,22 +11,22 @@ Public Class DateFormatter : Inherits ValueFormaterBase
     Public Overrides Function Format(ByVal AObject As Object) As String
         ' The placeholder keeps the slashes and width of a blank date when EmitPlaceHolder is set.
         If AObject Is Nothing OrElse Convert.IsDBNull(AObject) Then Return IIf(EmitPlaceHolder, "   /   /      ", String.Empty)
-        Dim tmp As Date
+        Dim dateValue As Date
 
         If TypeOf AObject Is Date Then
-            tmp = CDate(AObject)
+            dateValue = CDate(AObject)
         Else
-            ' A failed parse leaves tmp at Date.MinValue (Ticks 0), so the check below prints it
+            ' A failed parse leaves dateValue at Date.MinValue (Ticks 0), so the check below prints it
             ' as blank.
             Date.TryParse(AObject.ToString, _
                             Culture, _
                             Globalization.DateTimeStyles.AssumeLocal, _
-                            tmp)
+                            dateValue)
         End If
 
-        If tmp.Ticks = 0 Then Return IIf(EmitPlaceHolder, "   /   /      ", String.Empty)
+        If dateValue.Ticks = 0 Then Return IIf(EmitPlaceHolder, "   /   /      ", String.Empty)
         ' The pattern comes from the shared Culture, not from the calling thread.
-        Return tmp.ToString(Culture.DateTimeFormat.ShortDatePattern)
+        Return dateValue.ToString(Culture.DateTimeFormat.ShortDatePattern)
     End Function
 End Class
 End Namespace
