@@ -396,16 +396,16 @@ Public Class PrintMasterDetail
 		Dim TextSize As SizeF = New SizeF(ImgSize.Width, ImgSize.Height / 2)
 
 		Dim imageRect As New RectangleF(e.MarginBounds.Left, FPrintControls.YPos, ImgSize.Width, ImgSize.Height)
-		Dim textRect As New RectangleF(e.MarginBounds.Left + ImgSize.Width, FPrintControls.YPos + 10, e.MarginBounds.Width - ImgSize.Width, TextSize.Height)
-		Dim textRect2 As New RectangleF(e.MarginBounds.Left + ImgSize.Width, FPrintControls.YPos + 10 + TextSize.Height, e.MarginBounds.Width - ImgSize.Width, TextSize.Height)
+		Dim titleRect As New RectangleF(e.MarginBounds.Left + ImgSize.Width, FPrintControls.YPos + 10, e.MarginBounds.Width - ImgSize.Width, TextSize.Height)
+		Dim subTitleRect As New RectangleF(e.MarginBounds.Left + ImgSize.Width, FPrintControls.YPos + 10 + TextSize.Height, e.MarginBounds.Width - ImgSize.Width, TextSize.Height)
 
 		stringFormat.Alignment = StringAlignment.Center
 
 		If Not Image Is Nothing Then
 			e.Graphics.DrawImage(Image, imageRect)
 		End If
-		e.Graphics.DrawString(Title, TitleTools.Font, TitleTools.Brush, textRect, stringFormat)
-		e.Graphics.DrawString(SubTitle, HeaderTools.Font, HeaderTools.Brush, textRect2, stringFormat)
+		e.Graphics.DrawString(Title, TitleTools.Font, TitleTools.Brush, titleRect, stringFormat)
+		e.Graphics.DrawString(SubTitle, HeaderTools.Font, HeaderTools.Brush, subTitleRect, stringFormat)
 		' Move past the logo plus a 5-unit gap before drawing the rule.
 		FPrintControls.NewLine(ImgSize.Height + 5)
 		e.Graphics.DrawLine(HeaderTools.Pen, e.MarginBounds.Left, FPrintControls.YPos, e.MarginBounds.Right, FPrintControls.YPos)
