@@ -1,7 +1,7 @@
 Imports Pelmelix.Lib.V01.ConnectionStringFactory
 Imports Pelmelix.Lib.V01.Security
 
-Public Class BuildTests
+Public Class CryptAndEncodingTests
 
     <Fact>
     Public Sub ParserGuardaSenhaCriptografadaQueDecryptDevolve()
